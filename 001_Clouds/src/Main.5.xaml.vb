@@ -1,0 +1,4 @@
+Partial Public Class Main
+    Inherits System.Windows.Window
+
+End Class

@@ -1,0 +1,88 @@
+Imports System.Web
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Forms
+Imports System.Data.OleDb
+Imports Clouds.Global
+Imports CAR = Clouds.LorsaVex.Languages.Translate
+
+Partial Public Class Main
+    Inherits System.Windows.Window
+
+    Friend WithEvents hpApTools As System.Windows.Documents.Hyperlink
+
+#Region " Show MEnus Mainform "
+    ''' <summary>
+    ''' MouseDown fires when any mouse button is pressed, before it is released. A right or middle
+    ''' click on a menu icon therefore opens its section too. Each icon handler only forwards to its
+    ''' ImgMakeVisible routine and ignores sender and e, so the behaviour lives in that routine.
+    ''' </summary>
+    Private Sub ImgMnu_NewsPages_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnu_NewsPages.MouseDown
+        ImgMakeVisibleRssFeedAction()
+    End Sub
+    Private Sub ImgMnuSearchPage_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuSearchPage.MouseDown
+        ImgMakeVisibleSearchRobots()
+    End Sub
+    Private Sub ImgMnuFavorite_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavorite.MouseDown
+        ImgMakeVisibleFavorites()
+    End Sub
+    Private Sub ImgMnuClouds_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuClouds.MouseDown
+        ImgMakeVisibleClouds()
+    End Sub
+    Private Sub ImgMnuFavoriteGroup_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavoriteGroup.MouseDown
+        ImgMakeVisibleMultipleLink()
+    End Sub
+    Private Sub ImgMnuMap_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuMap.MouseDown
+        ImgMakeVisibleMap()
+    End Sub
+    Private Sub ImgmnuProgram_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgmnuProgram.MouseDown
+        ImgMakeVisibleWindowsProgram()
+    End Sub
+#End Region
+
+#Region " Show Browse List "
+    ''' <summary>
+    ''' Each menu handler forwards to a routine of the same purpose and ignores sender and e.
+    ''' MenuItem.Click is raised for keyboard activation as well as mouse clicks, so these routines
+    ''' run either way.
+    ''' </summary>
+    Private Sub MnuSelectconnection_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuSelectconnection.Click
+        SelectConnection()
+    End Sub
+    Private Sub MnuDefaulConnection_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuDefaulConnection.Click
+        DefaulConnection()
+    End Sub
+    Private Sub MnuMaintenanceConnection_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuMaintenanceConnection.Click
+        MaintenanceConnection()
+    End Sub
+    Private Sub MnuOpendatabaseAlbatross_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuOpendatabaseAlbatross.Click
+        OpendatabaseAlbatross()
+    End Sub
+    Private Sub MnuNewDataBase_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuNewDataBase.Click
+        newdatabase()
+    End Sub
+    Private Sub MnuOpenDefaultGroup_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuOpenDefaultGroup.Click
+        OpenDefaultGroup()
+    End Sub
+    Private Sub MnuClearAll_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuClearAll.Click
+        clearAll()
+    End Sub
+    Private Sub MnuOverview_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuOverview.Click
+        overview()
+    End Sub
+    Private Sub MnuBrowerNewTab_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowerNewTab.Click
+        BrowerNewTab()
+    End Sub
+    Private Sub MnuBrowerCloseTab_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowerCloseTab.Click
+        BrowerCloseTab()
+    End Sub
+    ''' <summary>
+    ''' Closing runs through closeApp rather than closing the window directly here, so whatever
+    ''' closeApp does is the only close path for this menu item.
+    ''' </summary>
+    Private Sub MnuCloseApp_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuCloseApp.Click
+        closeApp()
+    End Sub
+#End Region
+
+End Class
