@@ -18,11 +18,21 @@ Public Enum EWhereType
     InWhere = 2
     InWhere2 = 3
 End Enum
+''' <summary>
+''' 1 to 5 are also the TypeLinkID values of MultipleLink_To_Link: 1 favourite, 3 search robot,
+''' 4 map, 5 cloud.
+''' </summary>
 Public Enum TypeControl
     WebBrowser = 1
+    Favorite = 1
+    Favorites = 1
     SearchPage = 3
+    SearchRobot = 3
     Map = 4
     CloudsApp = 5
+    Cloud = 5
+    Clouds = 5
+    MultipleLink = 6
     Group = 7
 End Enum
 

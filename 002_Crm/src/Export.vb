@@ -16,6 +16,14 @@ Public Class Export
     End Sub
 
 
+    Sub ExportSearchFeed(ByVal SearchFeedID As Guid)
+        Dim Target As New ClsSearchFeed
+        Dim resu As DataView = Target.GetListSearchFeed("SearchFeedID = '" & SearchFeedID.ToString & "'")
+        resu.Table.TableName = GetFreeNamme("SearchFeed")
+        DatasetExport.Tables.Add(resu.Table.Copy)
+    End Sub
+
+
     Sub ExportClouds(ByVal CloudID As Guid)
         Dim Target As New ClsClouds
         Dim resu As DataView = Target.GetListClouds("CloudID = '" & CloudID.ToString & "'")

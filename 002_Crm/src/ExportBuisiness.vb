@@ -9,7 +9,7 @@ Public Class ExportBuisiness
     Function ExportSearchFeed(ByVal SearchFeedId As Guid, ByVal write As Boolean)
         Dim target As New ClsSearchFeed
         target.Fetch(SearchFeedId)
-        export.ExportClouds(target.SearchFeedID)
+        export.ExportSearchFeed(target.SearchFeedID)
         If write Then export.writeToFile()
     End Function
 

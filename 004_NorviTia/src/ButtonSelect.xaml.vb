@@ -19,6 +19,26 @@ Public Class ButtonSelect
         End Set
     End Property
 
+    ''' <summary>
+    ''' Grey text shown while the text box is empty.
+    ''' </summary>
+    Public Property WatermarkTxt As String
+        Get
+            Return TxtWatermark.Text
+        End Get
+        Set(ByVal value As String)
+            TxtWatermark.Text = value
+        End Set
+    End Property
+
+    Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox1.TextChanged
+        If TextBox1.Text = "" Then
+            TxtWatermark.Visibility = System.Windows.Visibility.Visible
+        Else
+            TxtWatermark.Visibility = System.Windows.Visibility.Hidden
+        End If
+    End Sub
+
     Public Event Click()
 
     ''' <summary>

@@ -266,6 +266,35 @@ Public Class DropDownPre
     End Function
 
     ''' <summary>
+    ''' Grey text shown while nothing is selected.
+    ''' </summary>
+    Public Property Watermark As String
+        Get
+            Return TxtWatermark.Text
+        End Get
+        Set(ByVal value As String)
+            TxtWatermark.Text = value
+        End Set
+    End Property
+
+    Private WithEvents _SelectionList As New System.Collections.ObjectModel.ObservableCollection(Of PropertyList)
+    ''' <summary>
+    ''' Entries given in markup; each Value is added to the combo as it arrives, after any list
+    ''' TypeInput added.
+    ''' </summary>
+    Public ReadOnly Property SelectionList As System.Collections.ObjectModel.ObservableCollection(Of PropertyList)
+        Get
+            Return _SelectionList
+        End Get
+    End Property
+
+    Private Sub _SelectionList_CollectionChanged(ByVal sender As Object, ByVal e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _SelectionList.CollectionChanged
+        For Each Item As PropertyList In e.NewItems
+            Combobox1.Items.Add(Item.Value)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Reapplies the widths at load time, after markup has had the chance to set TypeInput.
     ''' </summary>
     Private Sub DropDownPre_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
@@ -296,6 +325,11 @@ Public Class DropDownPre
     ''' Only the Color list has a preview to refresh.
     ''' </summary>
     Private Sub Combobox1_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles Combobox1.SelectionChanged
+        If Combobox1.SelectedItem Is Nothing Then
+            TxtWatermark.Visibility = Visibility.Visible
+        Else
+            TxtWatermark.Visibility = Visibility.Hidden
+        End If
         If _TypInput = "Color" Then
             Call setColor()
         End If

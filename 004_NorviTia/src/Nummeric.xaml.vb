@@ -15,6 +15,10 @@ Public Class Nummeric
         Else
             e.Handled = False
         End If
+        ' The decimal separator keys end in letters, so only IsDoublePoint lets them through.
+        If IsDoublePoint AndAlso (e.Key = Key.OemComma Or e.Key = Key.OemPeriod Or e.Key = Key.Decimal) Then
+            e.Handled = False
+        End If
 
 
     End Sub
@@ -27,6 +31,28 @@ Public Class Nummeric
         End Get
         Set(ByVal value As String)
             TextBox1.Text = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Lets the comma, point and keypad decimal keys through as well as the digits.
+    ''' </summary>
+    Public Property IsDoublePoint As Boolean
+
+    ''' <summary>
+    ''' Shows the currency sign of the current culture before the number.
+    ''' </summary>
+    Public Property IsMoneySign As Boolean
+        Get
+            Return TxtMoneySign.Visibility = System.Windows.Visibility.Visible
+        End Get
+        Set(ByVal value As Boolean)
+            TxtMoneySign.Text = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencySymbol
+            If value Then
+                TxtMoneySign.Visibility = System.Windows.Visibility.Visible
+            Else
+                TxtMoneySign.Visibility = System.Windows.Visibility.Collapsed
+            End If
         End Set
     End Property
 

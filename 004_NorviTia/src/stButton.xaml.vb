@@ -94,6 +94,32 @@ Public Class StButton
     End Property
 
     ''' <summary>
+    ''' The icon; a relative path given in markup is read from the assembly of that markup.
+    ''' Setting ButtonType afterwards replaces it again.
+    ''' </summary>
+    Public Property Source As ImageSource
+        Set(value As ImageSource)
+            imgButton.Source = value
+        End Set
+        Get
+            Return imgButton.Source
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The background of the inner button, in place of its white-to-grey gradient. Named with a
+    ''' capital G as the markup writes it.
+    ''' </summary>
+    Public Shadows Property BackGround As Brush
+        Set(value As Brush)
+            MyButton.Background = value
+        End Set
+        Get
+            Return MyButton.Background
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Overrides the preset caption. Setting ButtonType afterwards replaces this text again.
     ''' </summary>
     Public Sub Settext(text As String)

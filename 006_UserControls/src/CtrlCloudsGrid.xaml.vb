@@ -110,7 +110,14 @@ Partial Public Class GridClouds
     End Property
 
     Private _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Dim rv As DataRowView = LstClouds.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("CloudID")
+            End If
+            Return _SelectValue
+        End Get
         Set(ByVal value As Guid)
             _SelectValue = value
         End Set
@@ -756,7 +763,7 @@ Partial Public Class GridClouds
 
 
     Public Sub CommandUp()
-        Dim CurrentRow As Data.DataRowView
+        Dim CurrentRow As DataRowView
         Dim SelId As Integer
         Dim id1, id2 As Guid
         Dim Crm1 As Crm.ClsClouds
@@ -804,7 +811,7 @@ Partial Public Class GridClouds
         End Try
     End Sub
     Public Sub CommandDown()
-        Dim CurrentRow As Data.DataRowView
+        Dim CurrentRow As DataRowView
         Dim SelId As Integer
         Dim id1, id2 As Guid
         Dim Crm1 As Crm.ClsClouds

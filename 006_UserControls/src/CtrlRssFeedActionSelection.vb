@@ -43,7 +43,7 @@ Partial Public Class CtrlRssFeedActionSelection
 #End Region
 
 #Region "Declaration"
-    Public Sub Unload()
+    Public Sub Unload() Implements ISelection.Unload
         Try
             If TmrStart IsNot Nothing Then
                 TmrStart.IsEnabled = False
@@ -160,7 +160,7 @@ Partial Public Class CtrlRssFeedActionSelection
         End If
     End Sub
 
-    Public Sub Load() 'Implements ISelection.Load
+    Public Sub Load() Implements ISelection.Load
         ' initForm sets _IsLoading back to False, so Expander1_Expanded leaves options alone only
         ' for the duration of initForm.
         _IsLoading = True
@@ -196,6 +196,7 @@ Partial Public Class CtrlRssFeedActionSelection
         If fullScreen = True Then
             FullScreenMode = True
             RssFeedIDCurrent = RssFeedID
+            stpClicl(RssFeedID)
             currentIndex = index
             For C As Int32 = 0 To stpFeeds.Children.Count - 1 Step 1
                 If C <> index Then
@@ -590,7 +591,7 @@ Partial Public Class CtrlRssFeedActionSelection
         imgAddNew.Visibility = vis
     End Sub
 
-    Public Property UniqueIdentifier As System.Guid
+    Public Property UniqueIdentifier As System.Guid Implements ISelection.UniqueIdentifier
         Get
             Return _UniqueIdentifier
         End Get
@@ -602,7 +603,7 @@ Partial Public Class CtrlRssFeedActionSelection
         End Set
     End Property
 
-    Public Property Hidden As Boolean
+    Public Property Hidden As Boolean Implements ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -673,11 +674,11 @@ Partial Public Class CtrlRssFeedActionSelection
         setview(viewLayout.Alfabet)
     End Function
 
-    Public Sub SetVisibility(ByVal VisState As Visibility)
+    Public Sub SetVisibility(ByVal VisState As Visibility) Implements ISelection.SetVisibility
         Me.Visibility = VisState
     End Sub
 
-    Public Sub SetFocusText()
+    Public Sub SetFocusText() Implements ISelection.SetFocusText
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
     End Sub
@@ -685,7 +686,7 @@ Partial Public Class CtrlRssFeedActionSelection
 #Region "Properties"
     Private Event ClickFeedUrl(ByVal url As String) Implements ISelection.ClickItemUrl
     Public Event ClickItem(ByVal Gd As System.Guid) Implements ISelection.ClickItem
-    Public Event ClickItemLong(ByVal Lsdf As System.Guid) Implements ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal Lsdf As Long) Implements ISelection.ClickItemLong
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
 
@@ -722,7 +723,7 @@ Partial Public Class CtrlRssFeedActionSelection
     Public Sub OkClick()
     End Sub
 
-    Public Property ReturnOk As Boolean Implements ISelection.ReturnOk
+    Public Property ReturnOk As Boolean
         Get
             Return _ReturnOk
         End Get
@@ -1004,7 +1005,7 @@ Partial Public Class CtrlRssFeedActionSelection
     Private Sub IMGCorner_MouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles IMGCorner.MouseLeftButtonDown
         Load()
     End Sub
-    Public Sub Refresh()
+    Public Sub Refresh() Implements ISelection.Refresh
     End Sub
     ''' <summary>
     ''' Timer tick. Stopping first keeps a tick from landing while the sequential refresh runs.
@@ -1251,10 +1252,10 @@ Partial Public Class CtrlRssFeedActionSelection
     End Sub
 #End Region
 #Region "Next / Previous"
-    Private Sub hpnext_Click(sender As Object, e As RoutedEventArgs) Handles hpnext.Click
+    Private Sub hpPrevious_Click(sender As Object, e As RoutedEventArgs) Handles hpPrevious.Click
         nextLoading = True
-        ' Next moves towards index 0 and wraps to the last child. From -1 it goes to -2 and then
-        ' to Count - 1.
+        ' Previous moves towards index 0 and wraps to the last child. From -1 it goes to -2 and
+        ' then to Count - 1.
         currentIndex -= 1
         If currentIndex < 0 Then
             currentIndex = stpFeeds.Children.Count - 1
@@ -1262,10 +1263,10 @@ Partial Public Class CtrlRssFeedActionSelection
         setNextPrevious()
 
     End Sub
-    Private Sub hpPrevious_Click(sender As Object, e As RoutedEventArgs) Handles hpPrevious.Click
+    Private Sub hpnext_Click(sender As Object, e As RoutedEventArgs) Handles hpnext.Click
         'if there isno more nex go to first one
         If FeedFromPage = False Then
-            ' Previous moves towards the end. From -1 it starts at 1 to pass over the root row at
+            ' Next moves towards the end. From -1 it starts at 1 to pass over the root row at
             ' index 0, unless FeedFromPage is True. Past the last child it wraps to 0.
             If currentIndex = -1 Then
                 currentIndex = 1

@@ -580,168 +580,168 @@ Partial Public Class GridRssFeedItem
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "title"
         Field.Caption = "Title"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "link"
         Field.Caption = "Link"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "author"
         Field.Caption = "author"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "category"
         Field.Caption = "Category"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "enclosure"
         Field.Caption = "Enclosure"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "pubDate"
         Field.Caption = "Pub Date"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "source"
         Field.Caption = "Source"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "FontColor"
         Field.Caption = "Font Color"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "FontSizeText"
         Field.Caption = "Size Text"
-        Field.TypeField = CommonLib.ETypeField.Int
+        Field.TypeField = CommonLib.ETypeField.Integer_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ItemBorder"
         Field.Caption = "Width Border"
-        Field.TypeField = CommonLib.ETypeField.Int
+        Field.TypeField = CommonLib.ETypeField.Integer_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ItemBorderColor"
         Field.Caption = "Border Color"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ItemBorderBackground"
         Field.Caption = "Background "
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "TargetLink"
         Field.Caption = "Target Link"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ItemImage"
         Field.Caption = "Image Item"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ImageSource"
         Field.Caption = "Image"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "FillUniform"
         Field.Caption = "Fill Image (PNG)"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ExpanderFeedUrl"
         Field.Caption = "Child Rss Feed"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ExpanderTitle"
         Field.Caption = "Child Title"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ExpanderExpanded"
         Field.Caption = "Child Expanded"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ExpanderWebService"
         Field.Caption = "Use Web Service"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ExpandeEncode"
         Field.Caption = "Encode"
-        Field.TypeField = CommonLib.ETypeField.Description
+        Field.TypeField = CommonLib.ETypeField.String_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ReadInvisible"
         Field.Caption = "Read Invisible"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "Keep"
         Field.Caption = "Keep"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 
         Field = New CommonLib.ClsFieldsSearch
         Field.Name = "ItemVisible"
         Field.Caption = "Item Visible"
-        Field.TypeField = CommonLib.ETypeField.Bool
+        Field.TypeField = CommonLib.ETypeField.Boolean_
 
         col.Add(Field)
 

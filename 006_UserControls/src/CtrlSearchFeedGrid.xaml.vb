@@ -88,6 +88,10 @@ Partial Public Class GridSearchFeed
     Private _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim rv As DataRowView = LstSearchFeed.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("SearchFeedID")
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)
@@ -507,25 +511,25 @@ Partial Public Class GridSearchFeed
         ' Field names match the column names bound in the grid.
         oFieldValue.Name = "NameSearch"
         oFieldValue.Caption = "Name"
-        oFieldValue.TypeField = CommonLib.ETypeField.STRING
+        oFieldValue.TypeField = CommonLib.ETypeField.String_
         Cf.Add(oFieldValue)
 
         oFieldValue = New CommonLib.ClsFieldsSearch
         oFieldValue.Name = "UrlSearch"
         oFieldValue.Caption = "Url"
-        oFieldValue.TypeField = CommonLib.ETypeField.STRING
+        oFieldValue.TypeField = CommonLib.ETypeField.String_
         Cf.Add(oFieldValue)
 
         oFieldValue = New CommonLib.ClsFieldsSearch
         oFieldValue.Name = "UrlSearchNext"
         oFieldValue.Caption = "Search Next"
-        oFieldValue.TypeField = CommonLib.ETypeField.STRING
+        oFieldValue.TypeField = CommonLib.ETypeField.String_
         Cf.Add(oFieldValue)
 
         oFieldValue = New CommonLib.ClsFieldsSearch
         oFieldValue.Name = "Website"
         oFieldValue.Caption = "Website"
-        oFieldValue.TypeField = CommonLib.ETypeField.STRING
+        oFieldValue.TypeField = CommonLib.ETypeField.String_
 
         Cf.Add(oFieldValue)
 

@@ -104,6 +104,10 @@ Public Class GridTranslations
 
     Public Property SelectValue() As Guid
         Get
+            Dim rv As DataRowView = LstTranslations.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("TranslationsID")
+            End If
             Return Me._SelectValue
         End Get
         Set(ByVal Value As Guid)
@@ -338,8 +342,7 @@ Public Class GridTranslations
             ' The row position is taken before the dialog, so the same position is selected again
             ' after the reload.
             Dim intRow As Integer = CType(GetSelectedRows, Integer)
-            ' The record edited is the one whose ID is in SelectValue. It is not read from the
-            ' list here.
+            ' The record edited is the selected row, read through SelectValue.
             Dim valSelectedValue As Guid = SelectValue
 
             Dim ScrTranslations As New ScrTranslationsDetail
@@ -380,7 +383,7 @@ Public Class GridTranslations
                     Exit Sub
                 End If
                 Translations.SaveAll()
-                Refresh_Translations = True
+                Refresh.Refresh_Translations = True
                 If ColActionFields.SQL <> "" Then
                     searchSQl()
                 Else
@@ -545,116 +548,116 @@ Public Class GridTranslations
         Field = New ClsFieldsSearch
         Field.Name = "Name"
         Field.Caption = "Language"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransNext"
         Field.Caption = "Next"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransRefresh"
         Field.Caption = "Refresh"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransAllRead"
         Field.Caption = "All Read"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransOpen"
         Field.Caption = "Open"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransClose"
         Field.Caption = "Close"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransOrigninal"
         Field.Caption = "Original"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransRead"
         Field.Caption = "Read"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransSearch"
         Field.Caption = "Search"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransBack"
         Field.Caption = "Back"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransBigger"
         Field.Caption = "Bigger"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransSmaller"
         Field.Caption = "Smaller"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransHome"
         Field.Caption = "Home"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransFind"
         Field.Caption = "Find"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransAllReadMessage"
         Field.Caption = "Alll Read Msgbox"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransAddToReader"
         Field.Caption = "Add to Reader"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransNextRss"
         Field.Caption = "Next Rss"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "TransPreviousRss"
         Field.Caption = "Previous Rss"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
 
         Field = New ClsFieldsSearch
         Field.Name = "TransNextTen"
         Field.Caption = "Next 10"
-        Field.TypeField = ETypeField.TextBox
+        Field.TypeField = ETypeField.String_
         objCollection.Add(Field)
 
         ColActionFields.AllFields = objCollection

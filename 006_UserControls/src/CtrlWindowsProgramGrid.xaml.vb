@@ -124,6 +124,18 @@ Partial Public Class GridWindowsProgram
         End Set
     End Property
     Private _SelectValue As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Dim rv As DataRowView = LstWindowsProgram.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("WindowProgramID")
+            End If
+            Return _SelectValue
+        End Get
+        Set(ByVal value As Guid)
+            _SelectValue = value
+        End Set
+    End Property
     ''' <summary>
     ''' Returns the selected index, -1 when nothing is selected. Values that are set are discarded.
     ''' </summary>
@@ -573,31 +585,31 @@ Partial Public Class GridWindowsProgram
         Field = New ClsFieldsSearch
         Field.Name = "Name"
         Field.Caption = "Name"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "FileName"
         Field.Caption = "FileName"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "StartUpMap"
         Field.Caption = "Map Startup"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "Arguments"
         Field.Caption = "Arguments"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "Action"
         Field.Caption = "Action"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
 
@@ -605,13 +617,13 @@ Partial Public Class GridWindowsProgram
         Field = New ClsFieldsSearch
         Field.Name = "InstallationFile"
         Field.Caption = "Instal file or Site"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "InstallationKey"
         Field.Caption = "Installation Key"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Dim stl = New ArrayList()
@@ -632,20 +644,20 @@ Partial Public Class GridWindowsProgram
         ' This field name is qualified with its table, unlike the others.
         Field.Name = "WindowsProgram.GroupID"
         Field.Caption = "Group"
-        Field.TypeField = Commonlib.ETypeField.Combo_Type
+        Field.TypeField = Commonlib.ETypeField.Combobox_
         Field.CmbValueList = stl
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "ImageBlock"
         Field.Caption = "Image Block"
-        Field.TypeField = Commonlib.ETypeField.Text_Type
+        Field.TypeField = Commonlib.ETypeField.String_
         fields.Add(Field)
 
         Field = New ClsFieldsSearch
         Field.Name = "Hidden"
         Field.Caption = "Hidden"
-        Field.TypeField = Commonlib.ETypeField.Check_Type
+        Field.TypeField = Commonlib.ETypeField.Boolean_
         fields.Add(Field)
 
 

@@ -618,31 +618,31 @@ Partial Public Class GridClickRegistration
         _Field = New ClsFieldsSearch
         _Field.Name = "RegisterKey"
         _Field.Caption = "Guid"
-        _Field.TypeField = ETypeField.Schar
+        _Field.TypeField = ETypeField.String_
         _Fields.Add(_Field)
 
         _Field = New ClsFieldsSearch
         _Field.Name = "ItemName"
         _Field.Caption = "Name"
-        _Field.TypeField = ETypeField.Schar
+        _Field.TypeField = ETypeField.String_
         _Fields.Add(_Field)
 
         _Field = New ClsFieldsSearch
         _Field.Name = "Url"
         _Field.Caption = "Url"
-        _Field.TypeField = ETypeField.Schar
+        _Field.TypeField = ETypeField.String_
         _Fields.Add(_Field)
 
         _Field = New ClsFieldsSearch
         _Field.Name = "ItemType"
         _Field.Caption = "Type"
-        _Field.TypeField = ETypeField.Schar
+        _Field.TypeField = ETypeField.String_
         _Fields.Add(_Field)
 
         _Field = New ClsFieldsSearch
         _Field.Name = "UserGuid"
         _Field.Caption = "User Guid"
-        _Field.TypeField = ETypeField.Schar
+        _Field.TypeField = ETypeField.String_
         _Fields.Add(_Field)
 
         ColActionFields.AllFields = _Fields

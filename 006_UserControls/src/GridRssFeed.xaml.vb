@@ -191,7 +191,14 @@ Partial Public Class GridRssFeed
         End Set
     End Property
     Dim _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Dim rv As DataRowView = LstRssFeed.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("RssFeedID")
+            End If
+            Return _SelectValue
+        End Get
         Set(ByVal value As Guid)
             _SelectValue = value
         End Set
@@ -607,19 +614,19 @@ Partial Public Class GridRssFeed
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Name"
         a.Caption = "Name"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Url"
         a.Caption = "Url"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Website"
         a.Caption = "Website"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         Dim ValuesGroup As CommonLib.ClsTextID
@@ -639,7 +646,7 @@ Partial Public Class GridRssFeed
         a = New CommonLib.ClsFieldsSearch
         a.Name = "RssFeed.GroupID"
         a.Caption = "Group"
-        a.TypeField = CommonLib.ETypeField.TypeList
+        a.TypeField = CommonLib.ETypeField.Combobox_
         a.CmbValueList = listGroup
         Fields.Add(a)
 
@@ -647,119 +654,119 @@ Partial Public Class GridRssFeed
         a = New CommonLib.ClsFieldsSearch
         a.Name = "RefreshByOpen"
         a.Caption = "Refresh "
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Encoding"
         a.Caption = "Encoding"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "logon"
         a.Caption = "logon"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Password"
         a.Caption = "Password"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "AddToReaderButton"
         a.Caption = "Add Reader Button"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Webservice"
         a.Caption = "Use Web Service"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "Channel"
         a.Caption = "Channel"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "ChannelFeed"
         a.Caption = "Channel feed"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "HiddenMenu"
         a.Caption = "Hidden Menu"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "KeepItem"
         a.Caption = "Keep items Menu"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "PictureTop"
         a.Caption = "Image Top"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "PictureBackGround"
         a.Caption = "Background"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "SchemaColor"
         a.Caption = "Schema Color"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "IconFeed"
         a.Caption = "Icon Feed"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "FontSize"
         a.Caption = "FontSize"
-        a.TypeField = CommonLib.ETypeField.TypeNumeric
+        a.TypeField = CommonLib.ETypeField.Integer_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "VisibleDate"
         a.Caption = "Date Visible"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "VisibleAuthor"
         a.Caption = "Author Visible"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "TargetLink"
         a.Caption = "TargetLink"
-        a.TypeField = CommonLib.ETypeField.TypeText
+        a.TypeField = CommonLib.ETypeField.String_
         Fields.Add(a)
 
 
         a = New CommonLib.ClsFieldsSearch
         a.Name = "SearchFeed"
         a.Caption = "Search Feed"
-        a.TypeField = CommonLib.ETypeField.TypeCheckBox
+        a.TypeField = CommonLib.ETypeField.Boolean_
         Fields.Add(a)
 
         Dim ValuesSearchFeed As CommonLib.ClsTextID
@@ -779,7 +786,7 @@ Partial Public Class GridRssFeed
         a = New CommonLib.ClsFieldsSearch
         a.Name = "RssFeed.SearchFeedID"
         a.Caption = "Search Engine"
-        a.TypeField = CommonLib.ETypeField.TypeList
+        a.TypeField = CommonLib.ETypeField.Combobox_
         a.CmbValueList = listSearchFeed
         Fields.Add(a)
 

@@ -592,144 +592,144 @@ Partial Public Class GridRssFeedRoot
         Field = New ClsFieldsSearch()
         Field.Name = "title"
         Field.Caption = "Title"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "link"
         Field.Caption = "Link"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "description"
         Field.Caption = "Description"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "language"
         Field.Caption = "Language"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "managingEditor"
         Field.Caption = "Editor"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
 
         Field = New ClsFieldsSearch()
         Field.Name = "webMaster"
         Field.Caption = "Web Master"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
 
         Field = New ClsFieldsSearch()
         Field.Name = "pubDate"
         Field.Caption = "Pub Date"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
 
         Field = New ClsFieldsSearch()
         Field.Name = "lastBuildDate"
         Field.Caption = "Last Build"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "category"
         Field.Caption = "Category"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
 
         Field = New ClsFieldsSearch()
         Field.Name = "generator"
         Field.Caption = "Generator"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "docs"
         Field.Caption = "Docs"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "cloud"
         Field.Caption = "Cloud"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "ttl"
         Field.Caption = "Ttl"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
 
         Field = New ClsFieldsSearch()
         Field.Name = "image_url"
         Field.Caption = "Image url"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "image_link"
         Field.Caption = "Image Link"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "image_description"
         Field.Caption = "Description"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "image_title"
         Field.Caption = "Title"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "rating"
         Field.Caption = "Rating"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "textInput"
         Field.Caption = "Text Input"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "skipHours"
         Field.Caption = "Skip Hours"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "skipDays"
         Field.Caption = "Skip Days"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "Encoding"
         Field.Caption = "Encoding"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
         Field.Name = "MergeFeed"
         Field.Caption = "Merge Feed"
-        Field.TypeField = ETypeField.StringField
+        Field.TypeField = ETypeField.String_
         Fields.Add(Field)
 
         Field = New ClsFieldsSearch()
@@ -737,7 +737,7 @@ Partial Public Class GridRssFeedRoot
         ' compared as strings.
         Field.Name = "MergeSequence"
         Field.Caption = "Ratio Merge"
-        Field.TypeField = ETypeField.IntegerField
+        Field.TypeField = ETypeField.Integer_
         Fields.Add(Field)
 
         ColActionFields.AllFields = Fields

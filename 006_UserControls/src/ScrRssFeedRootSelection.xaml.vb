@@ -91,7 +91,7 @@ Public Class ScrRssFeedRootSelection
     ''' <summary>
     ''' The ID passed by the event is not used; OkClick reads the selection from the control again.
     ''' </summary>
-    Private Sub RssFeedRoot_ClickItem(ByVal RssFeedRootID As System.Guid) Handles RssFeedRoot.ClickItem
+    Private Sub RssFeedRoot_ClickItem(ByVal RssFeedRootID As Long) Handles RssFeedRoot.ClickItemLong
         OkClick()
     End Sub
     Private Sub ScrConnectionsSelection_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded

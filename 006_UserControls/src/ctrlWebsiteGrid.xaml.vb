@@ -145,13 +145,12 @@ Partial Public Class GridWebsite
         End Set
     End Property
     Private _SelectValue As Guid
-    ''' <summary>
-    ''' This class reads SelectValue but never assigns it. UpdateRecord, DeleteRecord and the
-    ''' SelectionChanged event all use it as the record ID, so the host must keep it in step with
-    ''' the selected row.
-    ''' </summary>
     Public Property SelectValue() As Guid
         Get
+            Dim rv As DataRowView = LstWebsite.SelectedItem
+            If Not rv Is Nothing Then
+                _SelectValue = rv.Item("WebsiteID")
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)
@@ -469,7 +468,6 @@ Partial Public Class GridWebsite
     Private Sub LstWebsite_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles LstWebsite.SelectionChanged
         Dim inti As Integer = GetSelectedRows
         Dim lngID As Guid = SelectValue
-        ' The event carries SelectValue as it stands, not the ID read from the new selection.
         RaiseEvent SelectionChanged(lngID)
     End Sub
 
@@ -587,7 +585,7 @@ Partial Public Class GridWebsite
         objFieldFilter.Name = "Title"
         objFieldFilter.Caption = "Title"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
         Dim GroupColumn As New ArrayList
         Dim OGroup As New ClsGroups
@@ -605,49 +603,49 @@ Partial Public Class GridWebsite
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "Website.GroupID"
         objFieldFilter.Caption = "Group"
-        objFieldFilter.TypeField = ETypeField.dBCombo
+        objFieldFilter.TypeField = ETypeField.Combobox_
         objFieldFilter.CmbValueList = GroupColumn
         ColFilds.Add(objFieldFilter)
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "HtmlPage"
         objFieldFilter.Caption = "HTML Page"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "ConfigurationXML"
         objFieldFilter.Caption = "XML File"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "UrlWebsite"
         objFieldFilter.Caption = "Url WebSite"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "StartPage"
         objFieldFilter.Caption = "Start Page"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "WidthMenu"
         objFieldFilter.Caption = "Width Menu"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "ClickRegistration"
         objFieldFilter.Caption = "Registration"
 
-        objFieldFilter.TypeField = ETypeField.Boolean
+        objFieldFilter.TypeField = ETypeField.Boolean_
         ColFilds.Add(objFieldFilter)
 
 
@@ -655,14 +653,14 @@ Partial Public Class GridWebsite
         objFieldFilter.Name = "Database"
         objFieldFilter.Caption = "Database"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "FitToPage"
         objFieldFilter.Caption = "Fit To Page"
 
-        objFieldFilter.TypeField = ETypeField.Boolean
+        objFieldFilter.TypeField = ETypeField.Boolean_
         ColFilds.Add(objFieldFilter)
 
 
@@ -682,7 +680,7 @@ Partial Public Class GridWebsite
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "Website.TranslationsID"
         objFieldFilter.Caption = "Language"
-        objFieldFilter.TypeField = ETypeField.dBCombo
+        objFieldFilter.TypeField = ETypeField.Combobox_
         objFieldFilter.CmbValueList = LaguageColumn
 
         ColFilds.Add(objFieldFilter)
@@ -692,7 +690,7 @@ Partial Public Class GridWebsite
         objFieldFilter.Name = "TopBackGround"
         objFieldFilter.Caption = "Top Background"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
 
@@ -700,37 +698,37 @@ Partial Public Class GridWebsite
         objFieldFilter.Name = "TopForeGround"
         objFieldFilter.Caption = "Top Font"
 
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "FrameBackground"
         objFieldFilter.Caption = "Background "
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "PathSilverLight"
         objFieldFilter.Caption = "Path Control"
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "BorderRssFeedColor"
         objFieldFilter.Caption = "Rss Feed Border"
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "StartPicturue"
         objFieldFilter.Caption = "Front Image"
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
 
         objFieldFilter = New ClsFieldsSearch
         objFieldFilter.Name = "StartPicturueUrl"
         objFieldFilter.Caption = "Front Image Url"
-        objFieldFilter.TypeField = ETypeField.String
+        objFieldFilter.TypeField = ETypeField.String_
         ColFilds.Add(objFieldFilter)
         ColActionFields.AllFields = ColFilds
 

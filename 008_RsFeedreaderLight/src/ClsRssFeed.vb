@@ -97,8 +97,8 @@ Public Class ClsRssFeed
 
         Select Case source
             Case SourceXML.EmbeddedFile
-
-            Case SourceXML.XMLString
+                reader = XmlReader.Create(Windows.Application.GetResourceStream(New Uri(XmlFileName, UriKind.Relative)).Stream)
+            Case SourceXML.XMLString, SourceXML.filestream
                 settings = New XmlReaderSettings()
                 ' A DOCTYPE is accepted, but with no resolver nothing external is fetched while
                 ' parsing.
@@ -220,7 +220,7 @@ Public Class ClsRssFeed
                                     Me.image_url = TextUtilities.Replace10(reader.Value)
                                 Case "image_link"
                                     Me.image_link = TextUtilities.Replace10(reader.Value)
-                                Case "description"
+                                Case "image_description"
                                     Me.image_description = TextUtilities.Replace10(reader.Value)
                                 Case "image_title"
                                     Me.image_title = TextUtilities.Replace10(reader.Value)

@@ -49,7 +49,7 @@ Public Class FeedList
         End If
         Dim feed As New ClsRssFeed
         Mouse.OverrideCursor = Cursors.Wait
-        Dim dt1 As Data.DataView
+        Dim dt1 As DataView
         Dim ClsRssFeedGroup As New Crm.ClsRssFeed
         Dim item As RssFeedItem
         Dim item1 As RssFeedItem
@@ -281,7 +281,7 @@ Public Class FeedList
 
     End Sub
     Public Function ClearAllFromHistory()
-        Dim Dt1 As Data.DataView
+        Dim Dt1 As DataView
         Dt1 = clsRssFeedItem.GetListRssFeedItem(" RssFeedID = {guid {" & RssFeedID.ToString & "}}")
         Dim i As Integer
         For i = Dt1.Count - 1 To 0 Step -1
@@ -494,7 +494,7 @@ Public Class FeedList
     End Sub
     Property RssFeedID As Guid
     Public Function existinHistory(ByVal url As String)
-        Dim dt1 As Data.DataView = clsRssFeedItem.GetListRssFeedItem("RssFeedID = {guid {" & RssFeedID.ToString & "}} And Link = '" & Replace(url, "'", "''") & "'")
+        Dim dt1 As DataView = clsRssFeedItem.GetListRssFeedItem("RssFeedID = {guid {" & RssFeedID.ToString & "}} And Link = '" & Replace(url, "'", "''") & "'")
         If dt1.Count = 0 Then
             Return False
         Else

@@ -1,0 +1,104 @@
+''' <summary>
+''' Modal picker around CtrlPsWdsSelection. After the window hides, callers read ReturnOk and
+''' PsWdID.
+''' </summary>
+Partial Public Class ScrPsWdsSelection
+    Inherits System.Windows.Window
+
+    Private _ReturnOk As Boolean
+    Private _PsWdID As System.Guid = Nothing
+
+    Public Sub New()
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        PsWds.Load()
+        PsWds.Rmatagrid.Visibility = System.Windows.Visibility.Collapsed
+        PsWds.RmHid.Visibility = System.Windows.Visibility.Collapsed
+        PsWds.LayoutSelectionScreen()
+    End Sub
+
+    Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOk.Click
+        OkClick()
+    End Sub
+    ''' <summary>
+    ''' Does nothing while no item is selected, so Enter or OK with an empty selection keeps the
+    ''' window open.
+    ''' </summary>
+    Public Sub OkClick()
+        If PsWds.IsItemSelected Then
+            PsWdID = PsWds.GetPsWdID
+            ReturnOk = True
+            Me.Hide()
+        End If
+    End Sub
+    Public Property ReturnOk() As Boolean
+        Get
+            Return _ReturnOk
+        End Get
+        Set(ByVal value As Boolean)
+            _ReturnOk = value
+        End Set
+    End Property
+    Public Property PsWdID() As System.Guid
+        Get
+            Return _PsWdID
+        End Get
+        Set(ByVal value As System.Guid)
+            _PsWdID = value
+        End Set
+    End Property
+    Public Sub Extrafilter(ByVal filter As String)
+        PsWds.ExtraFilter = filter
+    End Sub
+    Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
+        CancelClick()
+    End Sub
+    Public Sub CancelClick()
+        ReturnOk = False
+        Me.Hide()
+    End Sub
+    ''' <summary>
+    ''' An item click on the list confirms straight away, through the same check as OK.
+    ''' </summary>
+    Private Sub PsWds_ClickItem(ByVal PsWdID As System.Guid) Handles PsWds.ClickItem
+        OkClick()
+    End Sub
+    Private Sub ScrPsWdsSelection_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        Try
+            ' The 75 leaves room for the button row.
+            Me.Height = PsWds.ActualHeight + 75
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Private Sub msgboxxaml_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
+        If e.Key = System.Windows.Input.Key.Escape Then
+            CancelClick()
+        End If
+        If e.Key = System.Windows.Input.Key.Return Then
+            OkClick()
+        End If
+    End Sub
+    Private Sub PsWds_SizeChanged(ByVal sender As System.Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles PsWds.SizeChanged
+        Try
+            Me.Height = PsWds.ActualHeight + 75
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Hidden keeps the footer's space, so the list height, and the window height taken from it,
+    ''' stays the same.
+    ''' </summary>
+    Public Sub setEditInvisible()
+        PsWds.SptExtendedEditFooter.Visibility = System.Windows.Visibility.Hidden
+        PsWds.BrdExtendedEditFooter.Visibility = System.Windows.Visibility.Hidden
+        PsWds.imgEdit.Visibility = System.Windows.Visibility.Hidden
+    End Sub
+    Public Sub LoadAlfabet()
+        PsWds.loadAlfabet()
+    End Sub
+End Class
