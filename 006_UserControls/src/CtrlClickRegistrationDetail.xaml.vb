@@ -157,7 +157,7 @@ Partial Public Class CtrlClickRegistrationDetail
         CheckInput = True
         Dim EndLine As String = ""
         ' With Sound on, errors are spoken only and no message box is shown.
-        If Sound = False Then
+        If options.Sound = False Then
             EndLine = Chr(13) & Chr(10)
         End If
         Dim ErrorMessage As String
@@ -165,7 +165,7 @@ Partial Public Class CtrlClickRegistrationDetail
         End If
 
         If ErrorMessage <> "" Then
-            If Sound = False Then
+            If options.Sound = False Then
                 clsMessageBox.MessageBoxOK(ErrorMessage, "Input Error", Window.GetWindow(Me))
             End If
             Speaker.Speak("" & ErrorMessage)

@@ -67,9 +67,11 @@ Public Class Statistics
     End Sub
     Sub OpenByDate()
         Try
-            ' Style 101 renders the date as mm/dd/yyyy, so each row is one calendar day with the
-            ' time dropped.
-            LstByDate.ItemsSource = Crm.ClsGlobal.Query("SELECT Count(*) as [count], convert(varchar,DateClick,101) as dateClick FROM ClickRegistration GROUP BY  convert(varchar,DateClick,101) order by dateClick desc ")
+            ' The date as mm/dd/yyyy (style 101 on SQL Server, Format on Access), so each row is one
+            ' calendar day with the time dropped.
+            Dim DayText As String = "Format(DateClick,'mm/dd/yyyy')"
+            If Crm.ClsGlobal.IsSqlServer() Then DayText = "convert(varchar,DateClick,101)"
+            LstByDate.ItemsSource = Crm.ClsGlobal.Query("SELECT Count(*) as [count], " & DayText & " as [day] FROM ClickRegistration GROUP BY " & DayText & " order by " & DayText & " desc ")
         Catch
         End Try
     End Sub

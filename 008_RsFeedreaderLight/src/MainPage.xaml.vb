@@ -77,8 +77,8 @@ Public Class MainPage
         If setup.HiddenMenu Then
             StpMenu.Visibility = Visibility.Collapsed
         End If
-        ' Adding to favorites copies the feed into the default group.
-        If DefaultGroup Or user.CanAddFavorites = False Then
+        ' Adding to favorites copies the feed into the default group, as far as the user may add.
+        If DefaultGroup Or (user.Administrator = False And user.CanAddFavorites = False) Then
             TxtFavorites.Visibility = Visibility.Collapsed
         End If
         If setup.MinState Then

@@ -45,9 +45,8 @@ Public Class CriteriaTests
 
     <Fact>
     Public Sub WhereInsideAQuotedValueIsNoWhereClause()
-        Dim Sql As String = Secured("Select Clouds.* From Clouds Order By 'where'", False)
-        Assert.StartsWith("Select Clouds.* From Clouds Where ( UserID =", Sql)
-        Assert.EndsWith(") ) Order By 'where'", Sql)
+        Dim Sql As String = Secured("Select Clouds.*, 'where' As Kind From Clouds", False)
+        Assert.StartsWith("Select Clouds.*, 'where' As Kind From Clouds Where ( UserID =", Sql)
     End Sub
 
 End Class

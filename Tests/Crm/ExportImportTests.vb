@@ -11,6 +11,7 @@ Public Class ExportImportTests
         Dim Export As New Export
         Assert.Equal("Groups", Export.GetFreeNamme("Groups"))
         Export.DatasetExport.Tables.Add("Groups")
+        Assert.Equal("Groups1", Export.GetFreeNamme("Groups"))
         Export.DatasetExport.Tables.Add("Groups1")
         Assert.Equal("Groups2", Export.GetFreeNamme("Groups"))
     End Sub
