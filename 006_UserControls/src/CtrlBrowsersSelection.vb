@@ -9,10 +9,7 @@ Public Class CtrlBrowsersSelection
     End Sub
 
     Protected Overrides Function GetList(ByVal Criteria As String) As System.Data.DataView
-        Dim Records As New Crm.ClsBrowsers
-        If ConnectionString <> "" Then
-            Records.ConnectionStringDatabase = ConnectionString
-        End If
+        Dim Records As New Crm.ClsBrowsers(ConnectionString)
         Return Records.GetListBrowsers(Criteria)
     End Function
 
