@@ -60,7 +60,8 @@ Namespace CommonLib
             Get
                 Dim Parts As New List(Of String)
                 For Each Criterion As ClsFieldsSearchAction In Criteria
-                    If Criterion.Sql() <> "" Then Parts.Add(Criterion.Sql())
+                    Dim Condition As String = Criterion.Sql()
+                    If Condition <> "" Then Parts.Add(Condition)
                 Next
                 Return String.Join(" And ", Parts)
             End Get
@@ -128,7 +129,7 @@ Namespace CommonLib
             Next
 
             Dim Buttons As New StackPanel With {.Orientation = Orientation.Horizontal, .Margin = New Thickness(4)}
-            Dim BtnSearch As New Button With {.Content = "Search", .Margin = New Thickness(2), .Padding = New Thickness(6, 0, 6, 0), .IsDefault = True}
+            Dim BtnSearch As New Button With {.Content = "Search", .Margin = New Thickness(2), .Padding = New Thickness(6, 0, 6, 0)}
             Dim BtnHide As New Button With {.Content = "Hide", .Margin = New Thickness(2), .Padding = New Thickness(6, 0, 6, 0)}
             Dim BtnSave As New Button With {.Content = "Save View", .Margin = New Thickness(2), .Padding = New Thickness(6, 0, 6, 0)}
             Dim BtnSaveAs As New Button With {.Content = "Save View As", .Margin = New Thickness(2), .Padding = New Thickness(6, 0, 6, 0)}
