@@ -55,7 +55,7 @@ Partial Public Class Main
             Try
                 ' A failed import is reported, but a successful one is followed by a full refresh.
                 ' Exceptions skip the refresh silently.
-                If import.Import(CommonLib.Dialog.FileName) Then
+                If import.ImportXml(CommonLib.Dialog.FileName) Then
                     clsMessageBox.MessageBoxOK("Import " & CommonLib.Dialog.FileName & " succesfull", "Albatross Rss", Me)
                 Else
                     clsMessageBox.MessageBoxOK("Error Import " & CommonLib.Dialog.FileName, "Albatross Rss", Me)
@@ -66,6 +66,53 @@ Partial Public Class Main
 
         End If
     End Sub
+    ''' <summary>
+    ''' Writes every group with its favourites, clouds, feeds, maps, programs and favourite groups to
+    ''' one XML file, the kind ImportXMLFile reads back.
+    ''' </summary>
+    Public Sub ExportDatabase()
+        Dim Groups As New Crm.ClsGroups
+        Dim Dvw As DataView = Groups.GetListGroups("")
+        Dim Export As New Crm.ExportBuisiness
+        For i As Integer = 0 To Dvw.Count - 1
+            Export.ExportGroups(Dvw(i)("GroupID"), i = Dvw.Count - 1)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Keeps a copy of the open database for the day: beside the file, its name followed by the
+    ''' date (clouds.alb gives clouds_20240131.alb). A copy of the same day is replaced.
+    ''' </summary>
+    Public Sub DayDatabase()
+        Try
+            Dim File As String = Crm.ClsGlobal.MSAccesFile
+            Dim DayFile As String = Path.Combine(Path.GetDirectoryName(File), Path.GetFileNameWithoutExtension(File) & "_" & Date.Today.ToString("yyyyMMdd") & Path.GetExtension(File))
+            System.IO.File.Copy(File, DayFile, True)
+            clsMessageBox.MessageBoxOK("Copy " & DayFile & " succesfull", "Albatross Rss", Me)
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Error", Me)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Compacts the open database: its shared connections close, the Access engine writes a
+    ''' compacted copy, and the copy takes the file's place.
+    ''' </summary>
+    Public Sub CompactDatabase()
+        Try
+            Dim File As String = Crm.ClsGlobal.MSAccesFile
+            Dim Compacted As String = File & ".compact"
+            Crm.ClsGlobal.CloseConnection()
+            Dim Engine As Object = CreateObject("DAO.DBEngine.120")
+            Engine.CompactDatabase(File, Compacted)
+            System.IO.File.Delete(File)
+            System.IO.File.Move(Compacted, File)
+            clsMessageBox.MessageBoxOK("Compact " & File & " succesfull", "Albatross Rss", Me)
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Error", Me)
+        End Try
+    End Sub
+
     Public Function Opendatabase()
         ' Every tab must close before the database changes. Refusing, or cancelling the file
         ' dialog, returns Nothing.
@@ -563,7 +610,10 @@ Partial Public Class Main
     End Sub
 
     Public Sub openRssFeedActionSelection(ByVal RssFeedID As Guid)
-
+        Dim ClsRssFeed As New Crm.ClsRssFeed
+        If ClsRssFeed.Fetch(RssFeedID) Then
+            AddToTabUrlRssFeed(ClsRssFeed.Url, ClsRssFeed.Name)
+        End If
     End Sub
 
 

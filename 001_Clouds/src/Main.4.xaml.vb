@@ -4,7 +4,7 @@ Imports CommonLib
 Imports System.Windows
 Imports System.Windows.Automation
 Imports System.Threading
-Imports LorsaVex.CommonFunctions
+Imports CommonLib.CommonFunctions
 Imports Crm
 Imports System.IO
 Imports System.Windows.Forms
@@ -363,10 +363,10 @@ Partial Public Class Main
 
     Public Event loadapp As loadappEventHandler
 
-    Private Sub Main_Activated(sender As Object, e As System.EventArgs)
+    Private Sub Main_Activated(sender As Object, e As System.EventArgs) Handles Me.Activated
     End Sub
 
-    Private Sub Main_IsVisibleChanged(sender As Object, e As System.Windows.DependencyPropertyChangedEventArgs)
+    Private Sub Main_IsVisibleChanged(sender As Object, e As System.Windows.DependencyPropertyChangedEventArgs) Handles Me.IsVisibleChanged
 
         If options.StartUp Then
 
@@ -380,7 +380,7 @@ Partial Public Class Main
         End If
     End Sub
 
-    Private Sub Main_Loaded(sender As Object, e As System.Windows.RoutedEventArgs)
+    Private Sub Main_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         ' From here on StartUp is false, so later visibility changes do not reopen the default
         ' group.
         options.StartUp = False
@@ -629,8 +629,8 @@ Partial Public Class Main
             Dim Metaitem As New MetaItem
             mp.Title = frmMultiplelinks.Name
             For i As Integer = 0 To dv.Count - 1
-                Dim ID As New Guid(Convert.ToString(dv.Item(i).Item("MultipleToLinkID")))
-                Dim ReferenceID As New Guid(Convert.ToString(dv.Item(i).Item("ReferenceID")))
+                Dim ID As New Guid(System.Convert.ToString(dv.Item(i).Item("MultipleToLinkID")))
+                Dim ReferenceID As New Guid(System.Convert.ToString(dv.Item(i).Item("ReferenceID")))
                 ' Only these three link types are written to the page. Other types, and references
                 ' whose Fetch fails, are skipped.
                 Select Case CType(dv.Item(i).Item("TypeLinkID"), Crm.TypeLink)

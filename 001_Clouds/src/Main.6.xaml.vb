@@ -168,6 +168,14 @@ Public Class MetaItem
         End Set
     End Property
 End Class
+
+''' <summary>
+''' What a link on a page stands for: a news feed or a web page.
+''' </summary>
+Public Enum MetaType
+    RssFeed
+    WebPape
+End Enum
 #End Region
 
 #Region "Lines of text"

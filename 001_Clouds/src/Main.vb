@@ -25,17 +25,13 @@ Partial Public Class Main
     Private WithEvents RssFeedActionSelection As ISelection
 
 
-    Friend WithEvents ColSelection As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents DpSelection As System.Windows.Controls.DockPanel
-
-    Friend WithEvents BrdNavigate As System.Windows.Controls.Border
     Public WithEvents ColTabItems As TabItemsCol
 
     Public Sub MakeViewStateRssFeedAction()
         ' Returns early only when this panel is already the active one, is on screen and has no
         ' pending refresh. A set Refresh flag forces the reload below even while the panel is
         ' showing.
-        If ActiveSearch = ActiveSearchSelectction.RssFeedAction And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_RssFeedAction = False Then
+        If ActiveSearch = ActiveSearchSelectction.RssFeedAction And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_RssFeed = False Then
             Return
         End If
 
@@ -50,7 +46,7 @@ Partial Public Class Main
         Else
             ' In a single-line If the statements joined by a colon all depend on the condition, so
             ' the flag is cleared only after a reload that actually happened.
-            If Refresh.Refresh_RssFeedAction = True Then RssFeedActionSelection.Load() : Refresh.Refresh_RssFeedAction = False
+            If Refresh.Refresh_RssFeed = True Then RssFeedActionSelection.Load() : Refresh.Refresh_RssFeed = False
         End If
 
         'Make panel visible
@@ -96,7 +92,7 @@ Partial Public Class Main
         End If
         openRssFeedActionSelection(RssFeedActionID)
     End Sub
-    Private Sub ImgMnumnuRssFeedBuilder_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuRssFeedBuilder.MouseDown
+    Private Sub ImgMnumnuRssFeedBuilder_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuRssFeedBuilder.PreviewMouseDown
         Rssfeedbuilder()
     End Sub
 
@@ -452,16 +448,16 @@ Partial Public Class Main
     End Sub
 #End Region
 
-    Private Sub ImgMnumnuHistory_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuHistory.MouseDown
+    Private Sub ImgMnumnuHistory_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuHistory.PreviewMouseDown
         History()
     End Sub
-    Private Sub ImgMnumnuOverview_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuOverview.MouseDown
+    Private Sub ImgMnumnuOverview_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuOverview.PreviewMouseDown
         overview()
     End Sub
     Private Sub ImgMnumnuClose_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles ImgmnuClose.MouseDown
         closeApp()
     End Sub
-    Private Sub Main_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
+    Private Sub Main_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
         ' Equality means Control must be the only modifier held, so Ctrl+Shift+N does not match.
         ' e.Handled is never set, so the key still goes on to the focused element.
         If (e.KeyboardDevice.Modifiers = ModifierKeys.Control) Then
@@ -526,7 +522,7 @@ Partial Public Class Main
             End
         End If
     End Sub
-    Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' If closeApplication returns False the close is cancelled and the window stays open.
         If (closeApplication()) Then
             End
@@ -535,7 +531,7 @@ Partial Public Class Main
             e.Cancel = True
         End If
     End Sub
-    Private Sub Main_Unloaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+    Private Sub Main_Unloaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Unloaded
 
     End Sub
 
@@ -590,6 +586,9 @@ Partial Public Class Main
         Catch ex As Exception
         End Try
     End Sub
+    Private Sub GrdSplitter_DragCompleted(ByVal sender As Object, ByVal e As System.Windows.Controls.Primitives.DragCompletedEventArgs) Handles GrdSplitter.DragCompleted
+        unsetBusyResize()
+    End Sub
     Private Sub GrdSplitter_PreviewMouseLeftButtonUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles GrdSplitter.PreviewMouseLeftButtonUp
 
     End Sub
@@ -604,13 +603,43 @@ Partial Public Class Main
     End Sub
 
     Public Sub DoRegistriation(ByVal ShowScreen As Boolean)
+        RegistrationAlbatross(ShowScreen)
     End Sub
 #End Region
 
 #Region "subnew"
+    ''' <summary>
+    ''' Readies the window after its creation: the pages open in TblBasic, the tiles (stpBox) show
+    ''' while none is open, the fields of the older menu bar name the tabs that took their place,
+    ''' and the timer loads the pages that wait.
+    ''' </summary>
     Public Sub Subnew()
-
+        ColTabItems = New TabItemsCol
+        ColTabItems.BasicTabControl = TblBasic
+        stpBox = ScreenControls
+        ImgMnuSearchPage = ImgMnuSearchRobots
+        ImgMnuFavorite = ImgMnuFavorites
+        ImgMnuFavoriteGroup = ImgMnuMultipleLink
+        ImgMnuMap = ImgMnuMaps
+        ImgmnuProgram = ImgMnuWindowsProgram
+        Tmr = New System.Windows.Threading.DispatcherTimer
+        Tmr.Interval = TimeSpan.FromSeconds(1)
+        AddHandler Tmr.Tick, AddressOf Tmr_Elapsed
+        AddHandler ScreenControls.NavigateClick, AddressOf ColTabItems.ActivateOrLoad
+        AddHandler CtrlNavHistory.HistoryClick, AddressOf ColTabItems.ActivateOrLoad
     End Sub
+
+    ''' <summary>Whether the menus File and Search show.</summary>
+    Public Shared ReadOnly CheckMainVisibility As System.Windows.Visibility = System.Windows.Visibility.Visible
+    ''' <summary>Whether the item Export PDF shows.</summary>
+    Public Shared ReadOnly CheckEditDefault As System.Windows.Visibility = System.Windows.Visibility.Visible
+
+    ''' <summary>options.MainSettings, for the window's language binding.</summary>
+    Public Shared ReadOnly Property MainSettings As MainSettings
+        Get
+            Return options.MainSettings
+        End Get
+    End Property
 #End Region
 
 #Region "Translations"

@@ -307,107 +307,48 @@ Partial Public Class Main
 
 #Region "Controls"
     Friend WithEvents Window1 As Main
-    Friend WithEvents GrdSplitter As System.Windows.Controls.GridSplitter
-    Friend WithEvents menu1 As System.Windows.Controls.Menu
     Friend WithEvents MnuSelectconnection As System.Windows.Controls.MenuItem
     Friend WithEvents MnuDefaulConnection As System.Windows.Controls.MenuItem
     Friend WithEvents MnuMaintenanceConnection As System.Windows.Controls.MenuItem
     Friend WithEvents MnuOpendatabaseAlbatross As System.Windows.Controls.MenuItem
     Friend WithEvents MnuNewDataBase As System.Windows.Controls.MenuItem
     Friend WithEvents MnuOpenDefaultGroup As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuClearAll As System.Windows.Controls.MenuItem
+    Friend WithEvents MnuClearAll As New System.Windows.Controls.MenuItem
     Friend WithEvents MnuOverview As System.Windows.Controls.MenuItem
     Friend WithEvents MnuBrowerNewTab As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowerCloseTab As System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowerCloseTab As New System.Windows.Controls.MenuItem
     Friend WithEvents MnuCloseApp As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateRssFeedAction As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuRssFeedsMaintenance As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuShowRssFeedBuilder As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuGoWebsiteBuilder As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateSearchRobots As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateClouds As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateFavorites As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateMultipleLink As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateMap As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMakeViewStateWindowsProgram As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuHistory As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuFull As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserAddToFavorites As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPassWord As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPersonal As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPrint As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserSaveAs As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserRefresh As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPrintPreview As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserFind As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuLogonUser As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuAdministrationUsers As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuopenPassWordScreen As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuWebsiteBuilder As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuTranslations As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuShowBrowserList As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMaintenanceCategories As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuMaintenanceSearchFeed As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuClickRegistrationStatistics As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuClickRegistration As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuImportXMLFile As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuDeleteHistoryRssfeeds As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuUSBStickVersion As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuAlbtrossSettings As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuInternetOptions As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuPrivacyReport As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuAboutAP As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuRegistration As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuHelpScreen As System.Windows.Controls.MenuItem
-    Friend WithEvents StackPnl As System.Windows.Controls.StackPanel
-    Friend WithEvents StpMnu_NewsPages As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnu_NewsPages As System.Windows.Controls.Border
-    Friend WithEvents ImgMnu_NewsPages As System.Windows.Controls.Image
-    Friend WithEvents StpmnuRssFeedBuilder As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmmnuRssFeedBuilder As System.Windows.Controls.Border
-    Friend WithEvents ImgmnuRssFeedBuilder As System.Windows.Controls.Image
-    Friend WithEvents StpMnuDefaultSearch As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuDefaultSearch As System.Windows.Controls.Border
+    Friend WithEvents MnuBrowserAddToFavorites As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserPassWord As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserPersonal As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserPrint As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserSaveAs As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserRefresh As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserPrintPreview As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuBrowserFind As New System.Windows.Controls.MenuItem
+    Friend WithEvents MnuRegistration As New System.Windows.Controls.MenuItem
+    Friend WithEvents StpMnu_NewsPages As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgMnu_NewsPages As New System.Windows.Controls.Image
+    Friend WithEvents StpmnuRssFeedBuilder As New System.Windows.Controls.StackPanel
     Friend WithEvents ImgMnuDefaultSearch As System.Windows.Controls.Image
-    Friend WithEvents StpMnuClearAll As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuClearAll As System.Windows.Controls.Border
     Friend WithEvents ImgMnuClearAll As System.Windows.Controls.Image
-    Friend WithEvents StpMnuSearchPage As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuSearchPage As System.Windows.Controls.Border
-    Friend WithEvents ImgMnuSearchPage As System.Windows.Controls.Image
-    Friend WithEvents StpMnuFavorite As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuFavorite As System.Windows.Controls.Border
-    Friend WithEvents ImgMnuFavorite As System.Windows.Controls.Image
-    Friend WithEvents StpMnuClouds As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuClouds As System.Windows.Controls.Border
-    Friend WithEvents ImgMnuClouds As System.Windows.Controls.Image
-    Friend WithEvents StpMnuFavoriteGroup As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuFavoriteGroup As System.Windows.Controls.Border
-    Friend WithEvents ImgMnuFavoriteGroup As System.Windows.Controls.Image
-    Friend WithEvents StpMnuMap As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmMnuMap As System.Windows.Controls.Border
-    Friend WithEvents ImgMnuMap As System.Windows.Controls.Image
-    Friend WithEvents StpmnuProgram As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmmnuProgram As System.Windows.Controls.Border
-    Friend WithEvents ImgmnuProgram As System.Windows.Controls.Image
-    Friend WithEvents StpmnuHistory As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmmnuHistory As System.Windows.Controls.Border
-    Friend WithEvents ImgmnuHistory As System.Windows.Controls.Image
-    Friend WithEvents StpmnuOverview As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmmnuOverview As System.Windows.Controls.Border
-    Friend WithEvents ImgmnuOverview As System.Windows.Controls.Image
-    Friend WithEvents StpmnuClose As System.Windows.Controls.StackPanel
-    Friend WithEvents FrmmnuClose As System.Windows.Controls.Border
-    Friend WithEvents ImgmnuClose As System.Windows.Controls.Image
-    Friend WithEvents stpBox As System.Windows.Controls.Grid
-    Friend WithEvents hpNorvoTia As System.Windows.Documents.Hyperlink
-    Friend WithEvents ImgmnuCloseX As System.Windows.Controls.Image
-    Friend WithEvents hpHelp As System.Windows.Documents.Hyperlink
-    Friend WithEvents imgStart As System.Windows.Controls.Image
-    Friend WithEvents TxtDatabase As System.Windows.Controls.TextBlock
-    Friend WithEvents TxtUser As System.Windows.Controls.TextBlock
-    Friend WithEvents TxtLicence As System.Windows.Controls.TextBlock
-    Friend WithEvents TblBasic As System.Windows.Controls.TabControl
+    Friend WithEvents StpMnuSearchPage As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgMnuSearchPage As System.Windows.UIElement
+    Friend WithEvents StpMnuFavorite As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgMnuFavorite As System.Windows.UIElement
+    Friend WithEvents StpMnuClouds As New System.Windows.Controls.StackPanel
+    Friend WithEvents StpMnuFavoriteGroup As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgMnuFavoriteGroup As System.Windows.UIElement
+    Friend WithEvents StpMnuMap As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgMnuMap As System.Windows.UIElement
+    Friend WithEvents StpmnuProgram As New System.Windows.Controls.StackPanel
+    Friend WithEvents ImgmnuProgram As System.Windows.UIElement
+    Friend WithEvents StpmnuHistory As New System.Windows.Controls.StackPanel
+    Friend WithEvents stpBox As System.Windows.UIElement
+    Friend WithEvents imgStart As New System.Windows.Controls.Image
+    Friend WithEvents TxtDatabase As New System.Windows.Controls.TextBlock
+    Friend WithEvents TxtUser As New System.Windows.Controls.TextBlock
+    Friend WithEvents TxtLicence As New System.Windows.Controls.TextBlock
 #End Region
 
 End Class

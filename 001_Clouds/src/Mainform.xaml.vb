@@ -13,29 +13,30 @@ Partial Public Class Main
 
 #Region " Show MEnus Mainform "
     ''' <summary>
-    ''' MouseDown fires when any mouse button is pressed, before it is released. A right or middle
-    ''' click on a menu icon therefore opens its section too. Each icon handler only forwards to its
+    ''' PreviewMouseDown fires when any mouse button is pressed, before it is released (a tab keeps
+    ''' the plain MouseDown for itself). A right or middle click on a menu icon therefore opens its
+    ''' section too. Each icon handler only forwards to its
     ''' ImgMakeVisible routine and ignores sender and e, so the behaviour lives in that routine.
     ''' </summary>
     Private Sub ImgMnu_NewsPages_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnu_NewsPages.MouseDown
         ImgMakeVisibleRssFeedAction()
     End Sub
-    Private Sub ImgMnuSearchPage_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuSearchPage.MouseDown
+    Private Sub ImgMnuSearchPage_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuSearchPage.PreviewMouseDown
         ImgMakeVisibleSearchRobots()
     End Sub
-    Private Sub ImgMnuFavorite_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavorite.MouseDown
+    Private Sub ImgMnuFavorite_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavorite.PreviewMouseDown
         ImgMakeVisibleFavorites()
     End Sub
-    Private Sub ImgMnuClouds_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuClouds.MouseDown
+    Private Sub ImgMnuClouds_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuClouds.PreviewMouseDown
         ImgMakeVisibleClouds()
     End Sub
-    Private Sub ImgMnuFavoriteGroup_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavoriteGroup.MouseDown
+    Private Sub ImgMnuFavoriteGroup_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuFavoriteGroup.PreviewMouseDown
         ImgMakeVisibleMultipleLink()
     End Sub
-    Private Sub ImgMnuMap_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuMap.MouseDown
+    Private Sub ImgMnuMap_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuMap.PreviewMouseDown
         ImgMakeVisibleMap()
     End Sub
-    Private Sub ImgmnuProgram_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgmnuProgram.MouseDown
+    Private Sub ImgmnuProgram_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgmnuProgram.PreviewMouseDown
         ImgMakeVisibleWindowsProgram()
     End Sub
 #End Region
@@ -82,6 +83,63 @@ Partial Public Class Main
     ''' </summary>
     Private Sub MnuCloseApp_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuCloseApp.Click
         closeApp()
+    End Sub
+#End Region
+
+#Region " Menus of the window "
+    Private Sub ImgMnuPdfexport_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        BrowserPrint()
+    End Sub
+    Private Sub ImgMnumnuServerExport_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ExportDatabase()
+    End Sub
+    Private Sub ImgMnumnuServerImport_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ImportXMLFile()
+    End Sub
+    Private Sub ImgmnuDayServer_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        DayDatabase()
+    End Sub
+    Private Sub ImgmnuCompactserver_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        CompactDatabase()
+    End Sub
+    Private Sub ImgmnuCreateConnection_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        newdatabase()
+    End Sub
+    Private Sub ImgMnumnuConnectionsEdit_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        MaintenanceConnection()
+    End Sub
+    Private Sub ImgmnuLoadDefaultServer_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        DefaulConnection()
+    End Sub
+    Private Sub ImgmnuSelectConnection_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        SelectConnection()
+    End Sub
+    Private Sub ImgmnuAbout_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        AboutAP()
+    End Sub
+    Private Sub ImgMnumnuSettings_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        Settings()
+    End Sub
+    Private Sub hpApTools_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles hpApTools.Click
+        hpNorvoTia_Click(sender, e)
+    End Sub
+    ''' <summary>
+    ''' The size of the tiles that show while no page is open.
+    ''' </summary>
+    Private Sub mnuTabDisplaySmall_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ScreenControls.TileSize = ScrNewTile.TileSizes.Small
+    End Sub
+    Private Sub mnuTabDisplayBig_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ScreenControls.TileSize = ScrNewTile.TileSizes.Default
+    End Sub
+    Private Sub mnuTabDisplayLargeTitle_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ScreenControls.TileSize = ScrNewTile.TileSizes.Large
+    End Sub
+    ''' <summary>
+    ''' The pages lay themselves out anew when their room changes; during a drag of the splitter
+    ''' they wait for unsetBusyResize.
+    ''' </summary>
+    Private Sub DpSelection_SizeChanged(ByVal sender As System.Object, ByVal e As System.Windows.SizeChangedEventArgs)
     End Sub
 #End Region
 

@@ -24,6 +24,7 @@ Public Class ClsSecurity
         Snippets = 1
         SmartSnippets = 2
         CodeGeneration = 3
+        MicroSoftAccess = 4
     End Enum
 
     Declare Function OSGetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal AppName As String, ByVal KeyName As String, ByVal keydefault As String, ByVal ReturnString As String, ByVal NumBytes As Integer, ByVal Filename As String) As Integer
@@ -42,6 +43,7 @@ Public Class ClsSecurity
             Case EnumApplicationType.Snippets : Application = "Snippets" : ApplicationPrefix = "A"
             Case EnumApplicationType.SmartSnippets : Application = "SmartSnippets" : ApplicationPrefix = "B"
             Case EnumApplicationType.CodeGeneration : Application = "CodeGeneration" : ApplicationPrefix = "C"
+            Case EnumApplicationType.MicroSoftAccess : Application = "MicroSoftAccess" : ApplicationPrefix = "D"
         End Select
 
     End Sub

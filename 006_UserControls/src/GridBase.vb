@@ -52,8 +52,8 @@ Public MustInherit Class GridBase
     Protected MustOverride Sub CreateTable()
     ''' <summary>The rows of the table that meet Criteria (raw SQL after WHERE, "" for all).</summary>
     Protected MustOverride Function GetList(ByVal Criteria As String) As DataView
-    ''' <summary>Opens the detail window for a new record; True when it was saved.</summary>
-    Protected MustOverride Function ShowAddNew() As Boolean
+    ''' <summary>Opens the detail window for a new record; its key, or Guid.Empty when nothing was saved.</summary>
+    Protected MustOverride Function ShowAddNew() As Guid
     ''' <summary>Opens the detail window on the record ID; True when it was saved.</summary>
     Protected MustOverride Function ShowUpdate(ByVal ID As Guid) As Boolean
     ''' <summary>Deletes the record ID; False (after telling the user) when that failed.</summary>
@@ -203,10 +203,11 @@ Public MustInherit Class GridBase
     End Sub
 
     Public Sub AddNewRecord()
-        If ShowAddNew() Then
+        Dim ID As Guid = ShowAddNew()
+        If ID <> Guid.Empty Then
             Changed()
             Reload()
-            SelectRow(DvwItems.Count - 1)
+            SelectRowByID(ID)
         End If
     End Sub
 

@@ -36,7 +36,7 @@ Partial Public Class GridBrowsers
         Return Browsers.GetListBrowsers(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrBrowsersDetail
         d.Browsers = Browsers
         d.ConnectionString = ConnectionString
@@ -44,7 +44,8 @@ Partial Public Class GridBrowsers
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return Browsers.BrowserID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

@@ -36,7 +36,7 @@ Partial Public Class GridConnections
         Return Connections.GetListConnections(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrConnectionsDetail
         d.Connections = Connections
         d.ConnectionString = ConnectionString
@@ -44,7 +44,8 @@ Partial Public Class GridConnections
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return Connections.ConnectionID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

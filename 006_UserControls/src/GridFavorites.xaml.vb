@@ -35,7 +35,7 @@ Partial Public Class GridFavorites
         Return Favorites.GetListFavorites(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrFavoritesDetail
         DefaultGroup()
         d.Favorites = Favorites
@@ -43,7 +43,8 @@ Partial Public Class GridFavorites
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return Favorites.FavoriteID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

@@ -39,20 +39,20 @@ Partial Public Class GridGroups
     ''' <summary>
     ''' Asks a name; an empty answer (also Cancel) or a name already in use adds nothing.
     ''' </summary>
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim Name As String = InputBox("Name of the group", "New group", "")
-        If Name = "" Then Return False
+        If Name = "" Then Return Guid.Empty
         If Groups.ExistsGroupName(Name) Then
             MsgBox("This group already exists", MsgBoxStyle.Information)
-            Return False
+            Return Guid.Empty
         End If
         Groups.Clear()
         Groups.GroupName = Name
         If Not Groups.AddNew() Then
             MsgBox(Groups.ErrorMessage)
-            Return False
+            Return Guid.Empty
         End If
-        Return True
+        Return Groups.GroupID
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

@@ -36,7 +36,7 @@ Partial Public Class GridMap
         Return Map.GetListMap(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrMapDetail
         DefaultGroup()
         d.Map = Map
@@ -44,7 +44,8 @@ Partial Public Class GridMap
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return Map.MapID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

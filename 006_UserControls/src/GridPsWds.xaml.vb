@@ -37,14 +37,15 @@ Partial Public Class GridPsWds
         Return PsWds.GetListPsWds(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrPsWdsDetail
         d.PsWds = PsWds
         d.DefaulValues = DefaulValues
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return PsWds.PsWdID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

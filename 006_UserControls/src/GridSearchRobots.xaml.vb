@@ -35,7 +35,7 @@ Partial Public Class GridSearchRobots
         Return SearchRobots.GetListSearchRobots(Criteria)
     End Function
 
-    Protected Overrides Function ShowAddNew() As Boolean
+    Protected Overrides Function ShowAddNew() As Guid
         Dim d As New ScrSearchRobotsDetail
         DefaultGroup()
         d.SearchRobots = SearchRobots
@@ -43,7 +43,8 @@ Partial Public Class GridSearchRobots
         d.StatusAddNew()
         d.Owner = Window.GetWindow(Me)
         d.ShowDialog()
-        Return d.Tag = "OK"
+        If d.Tag = "OK" Then Return SearchRobots.SearchRobotsID
+        Return Guid.Empty
     End Function
 
     Protected Overrides Function ShowUpdate(ByVal ID As Guid) As Boolean

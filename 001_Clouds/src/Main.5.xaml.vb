@@ -1,4 +1,0 @@
-Partial Public Class Main
-    Inherits System.Windows.Window
-
-End Class
