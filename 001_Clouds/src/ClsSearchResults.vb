@@ -53,10 +53,10 @@ Public Class SearchPage
                 If ItemSearch.TextPart.TextBlockItems.MaxLengthItem <> -1 Then
 
                 End If 'debug only
+                items.Add(ItemSearch)
                 If EndLoop Then Exit Do
                 ' The next search starts at the next header's "<", so sections do not overlap.
                 PosIn2 = EndPos2
-                items.Add(ItemSearch)
             End If
         Loop
 

@@ -15,6 +15,8 @@ Public Class CtrlInternet
         PnlLogon.Height = 0
         Brw.ScriptErrorsSuppressed = True
         Brw.ObjectForScripting = Me.Script
+        AddHandler Script.RsfeedActivate, AddressOf RssFeed
+        AddHandler Script.DoDataBaseOpen, AddressOf DoDatabaseOpen
 
     End Sub
 

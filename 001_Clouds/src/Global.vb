@@ -367,7 +367,7 @@ Public Class scripting
             Dim file As String = options.MapDocuments + "_tmpImport4987878123AUYT.xml"
             My.Computer.FileSystem.WriteAllText(file, e.Result, False)
             Try
-                If fi.Import(file) = True Then
+                If fi.ImportXml(file) = True Then
                     NorviTia.clsMessageBox.MessageBoxOK("Import " + file + " succesfull", "Albatross Rss")
                 Else
                     NorviTia.clsMessageBox.MessageBoxOK("Error Import " + file, "Albatross Rss")

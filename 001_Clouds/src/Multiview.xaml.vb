@@ -347,6 +347,42 @@ Partial Public Class Multiview
             AddITem(True, ViewItem, "")
         End If
     End Sub
+    ''' <summary>
+    ''' A cloud's browser gets the cloud's logon, which it fills into the page's logon fields, and
+    ''' the cloud's way with secured pages, pop-ups and closing.
+    ''' </summary>
+    Public Sub AttachClouds(ByVal ViewItem As CtrlInternet, ByVal Cloud As Crm.ClsClouds)
+        ViewItem.Logon.AccountName = Cloud.Name
+        ViewItem.Logon.LogonID = Cloud.Logon
+        ViewItem.Logon.LogonPassWord = Cloud.PassWord
+        ViewItem.Logon.LogonPassHint = Cloud.Hint
+        ViewItem.Logon.LogonHTMLFiekd = Cloud.LogonHTMLFiekd
+        ViewItem.Logon.PasswordHTMLFiekd = Cloud.PasswordHTMLFiekd
+        ViewItem.Logon.ShowLogonBox = Cloud.ShowLogonScreen
+        ViewItem.Behavior.SecuredConnection = Cloud.SecuredConnection
+        ViewItem.Behavior.Blockpopup = Cloud.PopupBlocker
+        ViewItem.Behavior.PopupInNewTab = Cloud.PopupInNewTab
+        ViewItem.Behavior.ConfirmationBeforeClose = Cloud.ConfirmationBeforeClose
+        ViewItem.Behavior.NeverCloseAuto = Cloud.NeverClose
+    End Sub
+    ''' <summary>
+    ''' A search robot's browser is a web search; it opens the feeds its pages offer when the robot
+    ''' says so, and a robot that is never closed asks before its page closes.
+    ''' </summary>
+    Public Sub AttachSearchRobots(ByVal ViewItem As CtrlInternet, ByVal searchRobot As Crm.ClsSearchRobots)
+        ViewItem.websearch = True
+        ViewItem.Behavior.OpenRssfeeds = searchRobot.OpenRssFeeds
+        ViewItem.Behavior.ConfirmationBeforeClose = searchRobot.NeverClose
+    End Sub
+    Public Sub AttachFavorites(ByVal ViewItem As CtrlInternet, ByVal Favorite As Crm.ClsFavorites)
+        ViewItem.Behavior.ConfirmationBeforeClose = Favorite.ConfirmationBeforeClose
+    End Sub
+    ''' <summary>
+    ''' SpecialMapID is a Windows special folder (Environment.SpecialFolder); returns its path.
+    ''' </summary>
+    Public Function GetSpecialMap(ByVal SpecialMapID As Long) As String
+        Return Environment.GetFolderPath(CType(SpecialMapID, Environment.SpecialFolder))
+    End Function
     Public Event RssFeedOpen(ByVal RssFeedID As System.Guid)
     Public Sub RssfeedFromPage(ByVal rssfeed As String, ByVal Name As String, scriptingObect As Boolean, ByVal autoOpen As String)
         loadRssFeed(rssfeed, scriptingObect, autoOpen, Name)
@@ -1993,7 +2029,7 @@ Partial Public Class Multiview
     ''' Results replace the earlier child columns. The first link reuses an untouched second
     ''' tab, and the view then moves to the second column.
     ''' </summary>
-    Private Sub RssFeedSelectUrlList(Url As List(Of String)) Handles RssFeedActionSelection.ClickItemListUrl
+    Private Sub RssFeedSelectUrlList(Url As List(Of String))
         CloseChilderenSearch("")
         For i = 0 To Url.Count - 1
             Dim NewBrowser As CtrlInternet

@@ -30,6 +30,9 @@ Module Start
         ' The licence check runs before the log on, which applies its limited mode to the user.
         Win.DoRegistriation(False)
         Win.setDatabase(True, "")
+        ' The settings of the open database give the window its place, size and border.
+        Win.RestoreWidhtandheight()
+        Win.SetScreen()
 
         options.StartUp = True
         App.Run(Win)

@@ -362,8 +362,7 @@ Public Class TabItemsCol
 
     Public Sub CloseTab(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
         Dim img As System.Windows.Controls.Image = CType(sender, System.Windows.Controls.Image)
-        RemoveHandler img.MouseLeftButtonDown, AddressOf CloseTab
-        CloseTabFromUnique(img.Tag)
+        If CloseTabFromUnique(img.Tag) Then RemoveHandler img.MouseLeftButtonDown, AddressOf CloseTab
     End Sub
 
     Public Function removeHandlers(tb As TabItem)
@@ -390,13 +389,13 @@ Public Class TabItemsCol
     Public Function CloseTabFromUnique(Identifier As String) As Boolean
         Dim Tb As TabItem = GetTabItemFromUniqueIdentifier(Identifier)
         If Tb IsNot Nothing Then
-            Tb.MultiView.CloseMultiview()
-            Tb.MultiView = Nothing
-            Tb.MultiView = New Multiview
-            removeHandlers(Tb)
             If Not PosibletoCloseTab(Tb) Then
                 Return False
             End If
+            Tb.MultiView.CloseMultiview()
+            removeHandlers(Tb)
+            Tb.MultiView = Nothing
+            Tb.MultiView = New Multiview
             Tb.close()
             Me.BasicTabControl.Items.Remove(Tb.TB)
             List.Remove(Tb)
@@ -1060,7 +1059,7 @@ Public Class TabItemsCol
 
 #End Region
 
-    Event TabChanged(TypeTab As modCloudConstants.TypeControl, Mtype As LorsaVex.MultiviewType)
+    Event TabChanged(TypeTab As modCloudConstants.TypeControl, Mtype As MultiviewType)
 
     ''' <summary>
     ''' Holds -1 when no tab is selected.

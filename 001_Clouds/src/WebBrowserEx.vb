@@ -3,7 +3,7 @@
 ''' NewWindow2 when a page asks for a new window, LoadCompleted when a page is fully loaded and
 ''' DestroyWindow when a page closes its own window. NewWindow2 comes from the browser's
 ''' DWebBrowserEvents2 events through a sink connected in CreateSink; its NewWindow3 event gives
-''' the address asked for, kept in urlNewWindow.
+''' the address asked for, kept in urlNewWindow. ShowFindDialog opens the browser's Find dialog.
 ''' </summary>
 Public Class WebBrowserEx
     Inherits System.Windows.Forms.WebBrowser
@@ -35,6 +35,16 @@ Public Class WebBrowserEx
             Return Me.ActiveXInstance.Application
         End Get
     End Property
+
+    ''' <summary>
+    ''' The browser's own Find dialog for the page shown: command 1 of the command group
+    ''' CGID_IWebBrowser, sent to the document.
+    ''' </summary>
+    Public Sub ShowFindDialog()
+        Dim Target As IOleCommandTarget = CType(Me.Document.DomDocument, IOleCommandTarget)
+        Dim CommandGroup As New Guid("ED016940-BD5B-11cf-BA4E-00C04FD70816")
+        Target.Exec(CommandGroup, 1, 0, IntPtr.Zero, IntPtr.Zero)
+    End Sub
 
     Protected Overrides Sub CreateSink()
         MyBase.CreateSink()
@@ -113,6 +123,19 @@ Public Interface DWebBrowserEvents2
                    <System.Runtime.InteropServices.In()> ByVal dwFlags As UInteger,
                    <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> ByVal bstrUrlContext As String,
                    <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> ByVal bstrUrl As String)
+End Interface
+
+''' <summary>
+''' The command interface of the browser's document, through which ShowFindDialog opens Find.
+''' </summary>
+<System.Runtime.InteropServices.ComImport(),
+ System.Runtime.InteropServices.Guid("B722BCCB-4E68-101B-A2BC-00AA00404770"),
+ System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IOleCommandTarget
+    <System.Runtime.InteropServices.PreserveSig()>
+    Function QueryStatus(ByRef pguidCmdGroup As Guid, ByVal cCmds As UInteger, ByVal prgCmds As IntPtr, ByVal pCmdText As IntPtr) As Integer
+    <System.Runtime.InteropServices.PreserveSig()>
+    Function Exec(ByRef pguidCmdGroup As Guid, ByVal nCmdID As UInteger, ByVal nCmdexecopt As UInteger, ByVal pvaIn As IntPtr, ByVal pvaOut As IntPtr) As Integer
 End Interface
 
 ''' <summary>

@@ -124,6 +124,78 @@ Public Class ClsBrowsers
     End Function
 
     ''' <summary>
+    ''' Inserts the properties as a new browser under a fresh BrowserID, which is written back. An
+    ''' empty text is stored as NULL.
+    ''' </summary>
+    Public Function AddNew() As Boolean
+        OpenConnection()
+        Dim myCommand As New OleDbCommand("Insert Into Browsers ( [BrowserID], [BrowserName], [Executable], " & _
+            "[Download], [RegistryKey]) Values ( ?, ?, ?, ?, ?)", SqlConnection)
+        BrowserID = Guid.NewGuid()
+        myCommand.Parameters.Add(New OleDbParameter("BrowserID", OleDbType.Guid, 8, "BrowserID"))
+        myCommand.Parameters("BrowserID").Value = BrowserID
+        AddText(myCommand, "BrowserName", BrowserName)
+        AddText(myCommand, "Executable", Executable)
+        AddText(myCommand, "Download", Download)
+        AddText(myCommand, "RegistryKey", RegistryKey)
+        Try
+            myCommand.ExecuteNonQuery()
+            AddNew = True
+        Catch SQLexc As OleDbException
+            AddNew = False
+            ErrorMessage = SQLexc.Message
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Writes the properties to the row of the current BrowserID. An empty text is stored as NULL.
+    ''' </summary>
+    Public Function Update() As Boolean
+        Try
+            OpenConnection()
+            Dim myCommand As New OleDbCommand("Update Browsers Set [BrowserName] = ?, [Executable] = ?, " & _
+                "[Download] = ?, [RegistryKey] = ? Where [BrowserID] = ?", SqlConnection)
+            AddText(myCommand, "BrowserName", BrowserName)
+            AddText(myCommand, "Executable", Executable)
+            AddText(myCommand, "Download", Download)
+            AddText(myCommand, "RegistryKey", RegistryKey)
+            myCommand.Parameters.Add(New OleDbParameter("BrowserID", OleDbType.Guid, 8, "BrowserID"))
+            myCommand.Parameters("BrowserID").Value = BrowserID
+            myCommand.ExecuteNonQuery()
+            Update = True
+        Catch SQLexc As OleDbException
+            Update = False
+            ErrorMessage = SQLexc.Message
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Removes the row of the current BrowserID.
+    ''' </summary>
+    Public Function Delete() As Boolean
+        Try
+            OpenConnection()
+            Dim myCommand As New OleDbCommand("Delete From Browsers Where [BrowserID] = ?", SqlConnection)
+            myCommand.Parameters.Add(New OleDbParameter("BrowserID", OleDbType.Guid, 8, "BrowserID"))
+            myCommand.Parameters("BrowserID").Value = BrowserID
+            myCommand.ExecuteNonQuery()
+            Delete = True
+        Catch SQLexc As OleDbException
+            Delete = False
+            ErrorMessage = SQLexc.Message
+        End Try
+    End Function
+
+    Private Sub AddText(ByVal myCommand As OleDbCommand, ByVal ParameterName As String, ByVal Value As String)
+        myCommand.Parameters.Add(New OleDbParameter(ParameterName, OleDbType.VarWChar))
+        If Value <> "" Then
+            myCommand.Parameters(ParameterName).Value = Value
+        Else
+            myCommand.Parameters(ParameterName).Value = DBNull.Value
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Resets every field and the key.
     ''' </summary>
     Public Sub Clear()

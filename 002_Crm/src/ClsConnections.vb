@@ -177,6 +177,48 @@ Public Class ClsConnections
         End Try
     End Function
 
+    ''' <summary>
+    ''' Writes the properties to the row of the current ConnectionID. An empty text is stored as
+    ''' NULL.
+    ''' </summary>
+    Public Function Update() As Boolean
+        Try
+            OpenConnection()
+            Dim myCommand As New OleDbCommand("Update Connections Set [Name] = ?, [AccesDatabase] = ?, " & _
+                "[ConnectionString] = ?, [Encryption] = ?, [DefaultValue] = ? Where [ConnectionID] = ?", SqlConnection)
+            AddText(myCommand, "Name", Name)
+            AddText(myCommand, "AccesDatabase", AccesDatabase)
+            AddText(myCommand, "ConnectionString", ConnectionString)
+            AddText(myCommand, "Encryption", Encryption)
+            myCommand.Parameters.Add(New OleDbParameter("DefaultValue", OleDbType.Boolean))
+            myCommand.Parameters("DefaultValue").Value = DefaultValue
+            myCommand.Parameters.Add(New OleDbParameter("ConnectionID", OleDbType.Guid, 8, "ConnectionID"))
+            myCommand.Parameters("ConnectionID").Value = ConnectionID
+            myCommand.ExecuteNonQuery()
+            Update = True
+        Catch SQLexc As OleDbException
+            Update = False
+            ErrorMessage = SQLexc.Message
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Removes the row of the current ConnectionID.
+    ''' </summary>
+    Public Function Delete() As Boolean
+        Try
+            OpenConnection()
+            Dim myCommand As New OleDbCommand("Delete From Connections Where [ConnectionID] = ?", SqlConnection)
+            myCommand.Parameters.Add(New OleDbParameter("ConnectionID", OleDbType.Guid, 8, "ConnectionID"))
+            myCommand.Parameters("ConnectionID").Value = ConnectionID
+            myCommand.ExecuteNonQuery()
+            Delete = True
+        Catch SQLexc As OleDbException
+            Delete = False
+            ErrorMessage = SQLexc.Message
+        End Try
+    End Function
+
     Private Sub AddText(ByVal myCommand As OleDbCommand, ByVal ParameterName As String, ByVal Value As String)
         myCommand.Parameters.Add(New OleDbParameter(ParameterName, OleDbType.VarWChar))
         If Value <> "" Then

@@ -44,6 +44,21 @@ Public Class ClsHistory
     End Function
 
     ''' <summary>
+    ''' Every History row, of all users.
+    ''' </summary>
+    Public Function GetListHistory() As DataView
+        OpenConnection()
+        Dim da As New OleDbDataAdapter(New OleDbCommand("Select History.* From History ", SqlConnection)), ds As New DataSet
+        Dim dvw As DataView = Nothing
+        da.Fill(ds)
+        If ds.Tables.Count > 0 Then
+            dvw = ds.Tables(0).DefaultView
+        End If
+        GetListHistory = dvw
+        Closeconnection()
+    End Function
+
+    ''' <summary>
     ''' A shared connection is left open; only a connection this instance opened itself is closed.
     ''' </summary>
     Public Function Closeconnection()

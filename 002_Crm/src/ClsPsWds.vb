@@ -124,6 +124,23 @@ Public Class ClsPsWds
     End Function
 
     ''' <summary>
+    ''' Removes the row of the current PsWdID.
+    ''' </summary>
+    Public Function Delete() As Boolean
+        Try
+            OpenConnection()
+            Dim myCommand As New OleDbCommand("Delete From PsWds Where [PsWdID] = ?", SqlConnection)
+            myCommand.Parameters.Add(New OleDbParameter("PsWdID", OleDbType.Guid)).Value = PsWdID
+            myCommand.ExecuteNonQuery()
+            Delete = True
+        Catch objException As OleDbException
+            Delete = False
+            ErrorMessage = objException.Message
+        End Try
+        Closeconnection()
+    End Function
+
+    ''' <summary>
     ''' UserID and the text columns in the order Update and AddNew name them; "" is stored as NULL
     ''' and the password is encrypted.
     ''' </summary>
