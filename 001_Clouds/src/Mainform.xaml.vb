@@ -135,10 +135,6 @@ Partial Public Class Main
     Private Sub mnuTabDisplayLargeTitle_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         ScreenControls.TileSize = ScrNewTile.TileSizes.Large
     End Sub
-    ''' <summary>
-    ''' The pages lay themselves out anew when their room changes; during a drag of the splitter
-    ''' they wait for unsetBusyResize.
-    ''' </summary>
     Private Sub DpSelection_SizeChanged(ByVal sender As System.Object, ByVal e As System.Windows.SizeChangedEventArgs)
     End Sub
 #End Region

@@ -16,7 +16,7 @@ Partial Public Class ScreenLogon
         Dim Users As New Crm.ClsUsers
         Dim Dvw As DataView = Users.GetListUsers()
         For i As Integer = 0 To Dvw.Count - 1
-            If String.Equals(Dvw(i)("Logon").ToString, TxtLogon.Text, StringComparison.OrdinalIgnoreCase) AndAlso Dvw(i)("PassWord").ToString = TxtPassWord.Password Then
+            If String.Equals(Dvw(i)("Logon").ToString, TxtLogon.Text, StringComparison.OrdinalIgnoreCase) AndAlso Users.Fetch(CType(Dvw(i)("UserID"), Guid)) AndAlso Users.PassWord = TxtPassWord.Password Then
                 UserID = CType(Dvw(i)("UserID"), Guid)
                 Tag = "OK"
                 Close()

@@ -847,18 +847,6 @@ Public Class ClsFavorites
     End Sub
 
     ''' <summary>
-    ''' The cached list, filled from GetListFavorites on first use.
-    ''' </summary>
-    Public ReadOnly Property DvwFavorites() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListFavorites()
-            End If
-            Return GlDataView
-        End Get
-    End Property
-
-    ''' <summary>
     ''' True when a Favorites row with this Name exists, whoever owns it. An error gives False.
     ''' </summary>
     Public Function ExistsName(ByVal SearchName As String) As Boolean

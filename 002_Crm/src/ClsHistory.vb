@@ -12,7 +12,6 @@ Public Class ClsHistory
     Public Property NavigateDateBack As Date
 
     Public SqlConnection As New OleDbConnection
-    Public ErrorMessage As String
     Private _forcenew As Boolean
     Public Property ConnectionStringDatabase As String = ""
 
@@ -38,7 +37,6 @@ Public Class ClsHistory
             AddNew = True
         Catch objException As OleDbException
             AddNew = False
-            ErrorMessage = objException.Message
         End Try
         Closeconnection()
     End Function

@@ -8,11 +8,6 @@ Imports System.Data.OleDb
 ''' ErrorMessage set.
 ''' </summary>
 Public Class ClsMap
-    ''' <summary>
-    ''' Cached result of the last GetListMap call, with whatever criteria that call used.
-    ''' </summary>
-    Private GlDataView As DataView
-
     Private _MapID As Guid
     Private _Name As String = ""
     Private _Map As String = ""
@@ -72,8 +67,8 @@ Public Class ClsMap
     ''' Loads the Map rows with the group name joined in as GroupsGroupName. Criteria is raw SQL
     ''' placed after WHERE, so it may name the joined table, e.g. "Groups.GroupID = {guid {...}}",
     ''' and the caller must quote any values in it. For a user who is not an administrator the
-    ''' ClsCriteria security clause is added. The result also replaces the cached list. There is
-    ''' no Try, so database errors reach the caller.
+    ''' ClsCriteria security clause is added. There is no Try, so database errors reach the
+    ''' caller.
     ''' </summary>
     Public Function GetListMap(Optional ByVal Criteria As String = "") As DataView
         Dim Dvw As DataView = Nothing
@@ -118,7 +113,6 @@ Public Class ClsMap
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
-        GlDataView = Dvw
         GetListMap = Dvw
         Closeconnection()
     End Function
@@ -549,18 +543,6 @@ Public Class ClsMap
         Hidden = False
         ImageBlock = ""
     End Sub
-
-    ''' <summary>
-    ''' The cached list, filled from GetListMap on first use.
-    ''' </summary>
-    Public ReadOnly Property DvwMap() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListMap()
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     ''' <summary>
     ''' Adds the source rows whose MapID is not yet in Map, keeping their keys. Rows whose key

@@ -7,11 +7,6 @@ Imports System.Data.OleDb
 ''' ImportDataView overwrite its properties.
 ''' </summary>
 Public Class ClsMultipleLink
-    ''' <summary>
-    ''' Cached result of the last GetListMultipleLink call, with whatever criteria that call used.
-    ''' </summary>
-    Private GlDataView As DataView
-
     Private _MutipleLinkID As Guid
     Private _Name As String = ""
     Private _UserID As Guid
@@ -141,7 +136,6 @@ Public Class ClsMultipleLink
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
-        GlDataView = Dvw
         GetListMultipleLink = Dvw
         Closeconnection()
     End Function
@@ -369,25 +363,6 @@ Public Class ClsMultipleLink
         ImageBlock = ""
         GetDefaulValues()
     End Sub
-
-    ''' <summary>
-    ''' Rebuilds the cache with no criteria.
-    ''' </summary>
-    Public Sub ResetList()
-        GlDataView = GetListMultipleLink()
-    End Sub
-
-    ''' <summary>
-    ''' The cached list, loaded on first use.
-    ''' </summary>
-    Public ReadOnly Property DvwMultipleLink() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListMultipleLink()
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     ''' <summary>
     ''' Adds source rows whose MutipleLinkID is not yet in MultipleLink, under their own keys. Rows

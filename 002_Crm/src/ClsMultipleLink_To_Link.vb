@@ -6,11 +6,6 @@ Imports System.Data.OleDb
 ''' feed, 3 search robot, 4 map, 5 cloud. The links of a collection are shown in Sequence order.
 ''' </summary>
 Public Class ClsMultipleLink_To_Link
-    ''' <summary>
-    ''' Cached result of the last GetListMultipleLink_To_Link call.
-    ''' </summary>
-    Private GlDataView As DataView
-
     Private _MultipleToLinkID As Guid
     Private _MultipleLinkID As Guid
     Private _ReferenceID As Guid
@@ -72,7 +67,6 @@ Public Class ClsMultipleLink_To_Link
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
-        GlDataView = Dvw
         GetListMultipleLink_To_Link = Dvw
         Closeconnection()
     End Function
@@ -272,25 +266,6 @@ Public Class ClsMultipleLink_To_Link
         TypeLinkID = 0
         Sequence = 0
     End Sub
-
-    ''' <summary>
-    ''' Rebuilds the cache with no criteria.
-    ''' </summary>
-    Public Sub ResetList()
-        GlDataView = GetListMultipleLink_To_Link()
-    End Sub
-
-    ''' <summary>
-    ''' The cached list, loaded on first use.
-    ''' </summary>
-    Public ReadOnly Property DvwMultipleLink_To_Link() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListMultipleLink_To_Link()
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     ''' <summary>
     ''' Adds source rows whose MultipleToLinkID is not yet in MultipleLink_To_Link, under their own

@@ -5,8 +5,6 @@ Imports System.Data.OleDb
 ''' is stored encrypted and read back in plain text.
 ''' </summary>
 Public Class ClsPsWds
-    Private GlDataView As DataView
-
     Public Property PsWdID As Guid
     Public Property UserID As Guid
     Public Property PassWordName As String = ""
@@ -41,19 +39,9 @@ Public Class ClsPsWds
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If
-        GlDataView = dvw
         GetListPsWds = dvw
         Closeconnection()
     End Function
-
-    Public ReadOnly Property DvwPsWds() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListPsWds("")
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     Public Function Fetch(ByVal PsWdID As Guid) As Boolean
         Try

@@ -5,11 +5,6 @@ Imports System.Data.OleDb
 ''' one record at a time; Fetch, Clear and ImportDataView overwrite its properties.
 ''' </summary>
 Public Class ClsSearchRobots
-    ''' <summary>
-    ''' Cached result of the last GetListSearchRobots call.
-    ''' </summary>
-    Private GlDataView As DataView
-
     Private _SearchRobotsID As Guid
     Private _Name As String = ""
     Private _Url As String = ""
@@ -123,7 +118,6 @@ Public Class ClsSearchRobots
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
-        GlDataView = Dvw
         GetListSearchRobots = Dvw
         Closeconnection()
     End Function
@@ -373,25 +367,6 @@ Public Class ClsSearchRobots
         DefaultValue = False
         Hidden = False
     End Sub
-
-    ''' <summary>
-    ''' Rebuilds the cache with no criteria.
-    ''' </summary>
-    Public Sub ResetList()
-        GlDataView = GetListSearchRobots()
-    End Sub
-
-    ''' <summary>
-    ''' The cached list, loaded on first use.
-    ''' </summary>
-    Public ReadOnly Property DvwSearchRobots() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListSearchRobots()
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     ''' <summary>
     ''' Adds source rows whose SearchRobotsID is not yet in SearchRobots, under their own keys.

@@ -4,8 +4,6 @@ Imports System.Data.OleDb
 ''' Property bag for one UserGroups row: the rights the members of a user group have.
 ''' </summary>
 Public Class ClsUserGroups
-    Private GlDataView As DataView
-
     Public Property UserGroupID As Guid
     Public Property Administrator As Boolean
     ''' <summary>The members see every item except those linked to their group.</summary>
@@ -40,19 +38,9 @@ Public Class ClsUserGroups
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If
-        GlDataView = dvw
         GetListUserGroups = dvw
         Closeconnection()
     End Function
-
-    Public ReadOnly Property DvwUserGroups() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListUserGroups("")
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     Public Function Fetch(ByVal UserGroupID As Guid) As Boolean
         Try

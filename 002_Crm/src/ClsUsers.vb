@@ -5,8 +5,6 @@ Imports System.Data.OleDb
 ''' encrypted and read back in plain text.
 ''' </summary>
 Public Class ClsUsers
-    Private GlDataView As DataView
-
     Public Property UserID As Guid
     Public Property UserGroupID As Guid
     Public Property Name As String = ""
@@ -84,19 +82,9 @@ Public Class ClsUsers
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If
-        GlDataView = dvw
         GetListUsers = dvw
         Closeconnection()
     End Function
-
-    Public ReadOnly Property DvwUsers() As DataView
-        Get
-            If GlDataView Is Nothing Then
-                GlDataView = GetListUsers("")
-            End If
-            Return GlDataView
-        End Get
-    End Property
 
     Public Function Fetch(ByVal UserID As Guid) As Boolean
         Try

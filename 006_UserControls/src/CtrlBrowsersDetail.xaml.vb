@@ -32,14 +32,6 @@ Partial Public Class CtrlBrowsersDetail
     End Property
 
     Private _BrowserID As Guid
-    Property BrowserID() As Guid
-        Get
-            Return _BrowserID
-        End Get
-        Set(ByVal Value As Guid)
-            _BrowserID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

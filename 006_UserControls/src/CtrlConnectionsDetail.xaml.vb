@@ -33,14 +33,6 @@ Partial Public Class CtrlConnectionsDetail
     End Property
 
     Private _ConnectionID As Guid
-    Property ConnectionID() As Guid
-        Get
-            Return _ConnectionID
-        End Get
-        Set(ByVal Value As Guid)
-            _ConnectionID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

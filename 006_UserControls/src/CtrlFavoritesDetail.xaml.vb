@@ -31,14 +31,6 @@ Partial Public Class CtrlFavoritesDetail
     End Property
 
     Private _FavoriteID As Guid
-    Property FavoriteID() As Guid
-        Get
-            Return _FavoriteID
-        End Get
-        Set(ByVal Value As Guid)
-            _FavoriteID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

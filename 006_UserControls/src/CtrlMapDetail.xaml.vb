@@ -31,14 +31,6 @@ Partial Public Class CtrlMapDetail
     End Property
 
     Private _MapID As Guid
-    Property MapID() As Guid
-        Get
-            Return _MapID
-        End Get
-        Set(ByVal Value As Guid)
-            _MapID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

@@ -32,14 +32,6 @@ Partial Public Class CtrlMultipleLinkDetail
     End Property
 
     Private _MutipleLinkID As Guid
-    Property MutipleLinkID() As Guid
-        Get
-            Return _MutipleLinkID
-        End Get
-        Set(ByVal Value As Guid)
-            _MutipleLinkID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

@@ -32,14 +32,6 @@ Partial Public Class CtrlPsWdsDetail
     End Property
 
     Private _PsWdID As Guid
-    Property PsWdID() As Guid
-        Get
-            Return _PsWdID
-        End Get
-        Set(ByVal Value As Guid)
-            _PsWdID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

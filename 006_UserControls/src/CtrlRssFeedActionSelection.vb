@@ -362,7 +362,7 @@ Partial Public Class CtrlRssFeedActionSelection
         Dim searchFeed As Crm.ClsSearchFeed
         ' When FeedFromPage is False the loop starts at -1 and builds an extra first page, the
         ' "Select Channel Group" root row. Child index 0 is then that root, and feed row C sits at
-        ' child C + 1. fullscreenOne, openall, setNextPrevious and hpPrevious all rely on this
+        ' child C + 1. fullscreenOne, openall, setNextPrevious and hpnext all rely on this
         ' offset.
         For C As Int32 = startIndex To dv.Count - 1
             page = New RsFeedreaderLight.MainPage

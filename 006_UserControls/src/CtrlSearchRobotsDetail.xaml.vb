@@ -31,14 +31,6 @@ Partial Public Class CtrlSearchRobotsDetail
     End Property
 
     Private _SearchRobotsID As Guid
-    Property SearchRobotsID() As Guid
-        Get
-            Return _SearchRobotsID
-        End Get
-        Set(ByVal Value As Guid)
-            _SearchRobotsID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

@@ -32,14 +32,6 @@ Partial Public Class CtrlUserGroupsDetail
     End Property
 
     Private _UserGroupID As Guid
-    Property UserGroupID() As Guid
-        Get
-            Return _UserGroupID
-        End Get
-        Set(ByVal Value As Guid)
-            _UserGroupID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

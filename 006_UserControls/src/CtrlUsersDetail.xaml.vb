@@ -31,14 +31,6 @@ Partial Public Class CtrlUsersDetail
     End Property
 
     Private _UserID As Guid
-    Property UserID() As Guid
-        Get
-            Return _UserID
-        End Get
-        Set(ByVal Value As Guid)
-            _UserID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

@@ -32,14 +32,6 @@ Partial Public Class CtrlWindowsProgramDetail
     End Property
 
     Private _WindowProgramID As Guid
-    Property WindowProgramID() As Guid
-        Get
-            Return _WindowProgramID
-        End Get
-        Set(ByVal Value As Guid)
-            _WindowProgramID = Value
-        End Set
-    End Property
 
     Public DefaulValues As New Hashtable
 

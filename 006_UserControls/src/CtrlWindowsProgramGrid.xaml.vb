@@ -124,7 +124,7 @@ Partial Public Class GridWindowsProgram
         End Set
     End Property
     Private _SelectValue As Guid
-    Public Property SelectValue() As Guid
+    Public ReadOnly Property SelectValue() As Guid
         Get
             Dim rv As DataRowView = LstWindowsProgram.SelectedItem
             If Not rv Is Nothing Then
@@ -132,9 +132,6 @@ Partial Public Class GridWindowsProgram
             End If
             Return _SelectValue
         End Get
-        Set(ByVal value As Guid)
-            _SelectValue = value
-        End Set
     End Property
     ''' <summary>
     ''' Returns the selected index, -1 when nothing is selected. Values that are set are discarded.

@@ -1,8 +1,7 @@
 ''' <summary>
 ''' Dialog around CtrlMapDetail. Assign Map (and DefaulValues for a new
-''' record), call StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL",
-''' and MapID holds the saved record's key after "OK". The window is hidden, not closed,
-''' so these stay readable.
+''' record), call StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL".
+''' The window is hidden, not closed, so Tag stays readable.
 ''' </summary>
 Partial Public Class ScrMapDetail
     Inherits System.Windows.Window
@@ -34,18 +33,7 @@ Partial Public Class ScrMapDetail
         MapDetail.ShowForAddNew()
     End Sub
 
-    Private _MapID As Guid
-    Public Property MapID() As Guid
-        Get
-            Return _MapID
-        End Get
-        Set(ByVal value As Guid)
-            _MapID = value
-        End Set
-    End Property
-
     Private Sub MapDetail_HideScreenOk(ByVal MapID As Guid) Handles MapDetail.HideScreenOk
-        _MapID = MapID
         Me.Tag = "OK"
         Me.Hide()
     End Sub

@@ -1,8 +1,7 @@
 ''' <summary>
 ''' Dialog around CtrlMultipleLinkDetail. Assign MultipleLink (and DefaulValues for a new record),
-''' call StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL", and
-''' MutipleLinkID holds the saved record's key after "OK". The window is hidden, not closed, so
-''' these stay readable.
+''' call StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL". The
+''' window is hidden, not closed, so Tag stays readable.
 ''' </summary>
 Partial Public Class ScrMultipleLinkDetail
     Inherits System.Windows.Window
@@ -34,18 +33,7 @@ Partial Public Class ScrMultipleLinkDetail
         MultipleLinkDetail.ShowForAddNew()
     End Sub
 
-    Private _MutipleLinkID As Guid
-    Public Property MutipleLinkID() As Guid
-        Get
-            Return _MutipleLinkID
-        End Get
-        Set(ByVal value As Guid)
-            _MutipleLinkID = value
-        End Set
-    End Property
-
     Private Sub MultipleLinkDetail_HideScreenOk(ByVal MutipleLinkID As Guid) Handles MultipleLinkDetail.HideScreenOk
-        _MutipleLinkID = MutipleLinkID
         Me.Tag = "OK"
         Me.Hide()
     End Sub

@@ -1,8 +1,7 @@
 ''' <summary>
 ''' Dialog around CtrlPsWdsDetail. Assign PsWds (and DefaulValues for a new record), call
-''' StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL", and PsWdID
-''' holds the saved record's key after "OK". The window is hidden, not closed, so these stay
-''' readable.
+''' StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL". The window
+''' is hidden, not closed, so Tag stays readable.
 ''' </summary>
 Partial Public Class ScrPsWdsDetail
     Inherits System.Windows.Window
@@ -34,18 +33,7 @@ Partial Public Class ScrPsWdsDetail
         PsWdsDetail.ShowForAddNew()
     End Sub
 
-    Private _PsWdID As Guid
-    Public Property PsWdID() As Guid
-        Get
-            Return _PsWdID
-        End Get
-        Set(ByVal value As Guid)
-            _PsWdID = value
-        End Set
-    End Property
-
     Private Sub PsWdsDetail_HideScreenOk(ByVal PsWdID As Guid) Handles PsWdsDetail.HideScreenOk
-        _PsWdID = PsWdID
         Me.Tag = "OK"
         Me.Hide()
     End Sub

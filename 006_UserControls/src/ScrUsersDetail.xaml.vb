@@ -1,13 +1,9 @@
 ''' <summary>
-''' Dialog around CtrlUsersDetail. Assign Users (and DefaulValues for a new record), call
-''' StatusAddNew or StatusUpdate, then ShowDialog. Afterwards Tag is "OK" or "CANCEL", and UserID
-''' holds the saved record's key after "OK". The window is hidden, not closed, so these stay
-''' readable.
+''' Dialog around CtrlUsersDetail. Assign Users, call StatusUpdate, then ShowDialog. Afterwards Tag
+''' is "OK" or "CANCEL". The window is hidden, not closed, so Tag stays readable.
 ''' </summary>
 Partial Public Class ScrUsersDetail
     Inherits System.Windows.Window
-
-    Public DefaulValues As New Hashtable
 
     Private _Users As Crm.ClsUsers
     Public Property Users() As Crm.ClsUsers
@@ -27,25 +23,7 @@ Partial Public Class ScrUsersDetail
         UsersDetail.ShowForUpdate(UserID)
     End Sub
 
-    Public Sub StatusAddNew()
-        UsersDetail.Users = Users
-        ' Default values are passed on only when adding a new record.
-        UsersDetail.DefaulValues = DefaulValues
-        UsersDetail.ShowForAddNew()
-    End Sub
-
-    Private _UserID As Guid
-    Public Property UserID() As Guid
-        Get
-            Return _UserID
-        End Get
-        Set(ByVal value As Guid)
-            _UserID = value
-        End Set
-    End Property
-
     Private Sub UsersDetail_HideScreenOk(ByVal UserID As Guid) Handles UsersDetail.HideScreenOk
-        _UserID = UserID
         Me.Tag = "OK"
         Me.Hide()
     End Sub

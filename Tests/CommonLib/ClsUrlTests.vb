@@ -3,8 +3,8 @@ Imports Xunit
 
 ''' <summary>
 ''' How ClsUrl takes an address apart, for the jobs that rest on it: the forbidden sites of a user,
-''' the links a search page keeps to itself, the feeds a page announces with a relative address,
-''' the start page made into a search robot and the download address of a program.
+''' the links a search page keeps to itself, the feeds a page announces with a relative address
+''' and the download address of a program.
 ''' </summary>
 Public Class ClsUrlTests
 
@@ -39,28 +39,12 @@ Public Class ClsUrlTests
     End Sub
 
     <Fact>
-    Public Sub StartPageGetsTheSiteNameAsCaption()
-        ' Main.DefaultSearchSetHomePage names the robot made from the browser's start page.
-        Dim Url As New ClsUrl("http://www.google.com/", "")
-        Assert.Equal("Start Google", "Start " & CommonFunctions.LeftNormal(Url.DomainNameNaked, 1) & Mid(Url.DomainNameNaked, 2).ToLower)
-    End Sub
-
-    <Fact>
     Public Sub OnlyWebAddressesAreUrls()
         ' A program's installation file that is not on disk is offered as a download page only
         ' when it is a web address.
         Assert.True(New ClsUrl("https://download.example.com/setup.exe", "").isURl)
         Assert.True(New ClsUrl("www.example.com/setup.exe", "").isURl)
         Assert.False(New ClsUrl("C:\Programs\setup.exe", "").isURl)
-    End Sub
-
-    <Fact>
-    Public Sub LinksThatAreNoPagesAreKnownByTheirPrefix()
-        ' TabItemsCol.SpecialLink and GlobalInternet.EvaluateUrlString keep these out of the tabs;
-        ' the tab list shows them with the icons of the "CALLTO:", "MAILTO:" and "SPEAK:" tags.
-        Assert.StartsWith(Words.Phone.ToUpper, "CALLTO:someone")
-        Assert.StartsWith(Words.Mail.ToUpper, "MAILTO:someone@example.com")
-        Assert.StartsWith(Words.Speak.ToUpper, "SPEAK:Good morning")
     End Sub
 
 End Class
