@@ -54,11 +54,14 @@ Namespace CommonLib
         ' Set by BuildScreen: show the values of Criteria, and enable the buttons of a saved query.
         Private ShowValues As Action
         Private ShowEditable As Action(Of Boolean)
+        ' The panel BuildScreen put on screen; a grid that clears its panel ends the search.
+        Private Shown As Object
 
-        ''' <summary>The conditions of the criteria that have a value, joined with And.</summary>
+        ''' <summary>The conditions of the criteria that have a value, joined with And; "" once the panel is cleared from the screen.</summary>
         Public ReadOnly Property SQL As String
             Get
                 Dim Parts As New List(Of String)
+                If Shown IsNot Nothing AndAlso Shown.Parent Is Nothing Then Return ""
                 For Each Criterion As ClsFieldsSearchAction In Criteria
                     Dim Condition As String = Criterion.Sql()
                     If Condition <> "" Then Parts.Add(Condition)
@@ -71,6 +74,7 @@ Namespace CommonLib
             Criteria.Clear()
             ShowValues = Nothing
             ShowEditable = Nothing
+            Shown = Nothing
         End Sub
 
         Public Sub AddCriteria()
@@ -149,6 +153,7 @@ Namespace CommonLib
             Panel.Children.Add(Fields)
             Panel.Children.Add(Buttons)
             Screen.Children.Add(Panel)
+            Shown = Panel
 
             ShowValues = Sub()
                              For Each Show As Action In Shows

@@ -704,7 +704,7 @@ Public Class CtrlInternet
                     Dim DefaultValues As New Hashtable
                     DefaultValues("pubDate") = CommonFunctions.getGTMDateTime()
 
-                    DefaultValues("CVDate") = CommonFunctions.getGTMDate()
+                    DefaultValues("CvDate") = CommonFunctions.getGTMDate()
                     DefaultValues("CVTime") = "12:00:00 AM"
                     DefaultValues("guid") = Guid.NewGuid.ToString
                     DefaultValues("title") = Title

@@ -294,7 +294,7 @@ Partial Public Class Main
 
     Public Sub History()
         For i As Integer = 0 To ColTabItems.Count - 1
-            If ColTabItems(i).ControlType = TypeControl.History Then
+            If ColTabItems(i).ControlType = TypeControl.EditControl AndAlso ColTabItems(i).EditType = EnmEditType.Historory Then
                 ColTabItems.BasicTabControl.SelectedIndex = i
                 Exit Sub
             End If
@@ -652,7 +652,7 @@ Partial Public Class Main
             ' On a failed test the previous file is restored, so the running session stays on the
             ' old database.
             ClsGlobal.MSAccesFile = OldDatabase
-            NorviTia.clsMessageBox.MessageBoxOK("Can't open the database. Change the connection data or try it again", "Connection Problem", Me)
+            NorviTia.clsMessageBox.MessageBoxOK("Can't open the database. Change the connection data or try it again", "Connection Problem", If(Me.IsLoaded, Me, Nothing))
         Else
             ClsGlobal.CloseConnection()
             options.setCon(ClsGlobal.GetConnectionString)

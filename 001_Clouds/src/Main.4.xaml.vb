@@ -229,6 +229,8 @@ Partial Public Class Main
             FirstTime()
 
             IconVisibility()
+            ScreenControls.load()
+            CtrlNavHistory.load()
 
         Catch ex As Exception
             ' Any error ends the method silently, and the steps after it are skipped.

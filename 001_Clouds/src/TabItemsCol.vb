@@ -307,7 +307,7 @@ Public Class TabItemsCol
                                 End If
                         End Select
                 End Select
-                If Not iconFound Then
+                If Not iconFound AndAlso iconName <> "" Then
                     Dim bmpIcon As New BitmapImage(New Uri("./Resources/" & iconName, UriKind.Relative))
                     img.Source = bmpIcon
                 End If

@@ -52,6 +52,9 @@ Public Class Export
         Dim Target As New ClsMap
         Dim resu As DataView = Target.GetListMap("MapID = '" & MapID.ToString & "'")
         resu.Table.TableName = GetFreeNamme("Map")
+        ' The column Map is written as an attribute: an element <Map> inside <Map> reads back as a
+        ' nested table, and the import loses the value.
+        resu.Table.Columns("Map").ColumnMapping = MappingType.Attribute
         DatasetExport.Tables.Add(resu.Table.Copy)
     End Sub
 

@@ -664,7 +664,7 @@ Partial Public Class CtrlRssFeedActionSelection
                         itemUser.Foreground = Brushes.Blue
                         itemUser.Content = dvw(C)("GroupsGroupName")
                         groupNames = groupNames + ("*" + dvw(C)("GroupsGroupName") + "*")
-                        If CType(dvGroups(C)("GroupID"), System.Guid) = defaultId Then
+                        If CType(dvw(C)("GroupID"), System.Guid) = defaultId Then
                             itemUser.IsSelected = True
                         End If
                     End If

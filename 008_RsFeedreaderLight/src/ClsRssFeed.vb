@@ -122,6 +122,7 @@ Public Class ClsRssFeed
                 FileName = XmlFileName
                 sr = New StreamReader(XmlFileName)
                 s = sr.ReadToEnd
+                sr.Close()
                 Dim c As New StringReader(s)
 
                 ' Default reader settings are used here. Under .NET 3.5 these prohibit a DTD, so a

@@ -77,8 +77,9 @@ Public Class MainPage
         If setup.HiddenMenu Then
             StpMenu.Visibility = Visibility.Collapsed
         End If
-        ' Adding to favorites copies the feed into the default group, as far as the user may add.
-        If DefaultGroup Or (user.Administrator = False And user.CanAddFavorites = False) Then
+        ' Adding to favorites copies a feed found on a web page (the panel reads it from the
+        ' connections database) into the default group, as far as the user may add.
+        If FeedWebpage = False Or (user.Administrator = False And user.CanAddFavorites = False) Then
             TxtFavorites.Visibility = Visibility.Collapsed
         End If
         If setup.MinState Then
@@ -93,7 +94,13 @@ Public Class MainPage
     ''' </summary>
     Private Sub SetSchema(ByVal schema As String)
         If schema = "" Then Exit Sub
-        Dim back As Color = ColorName.GetColorFromString(Replace(Replace(schema, "Gradient ", ""), " ", ""))
+        Dim back As Color
+        ' A name WPF does not know (the detail screen offers "Grey") leaves the header as it is.
+        Try
+            back = ColorName.GetColorFromString(Replace(Replace(schema, "Gradient ", ""), " ", ""))
+        Catch ex As FormatException
+            Exit Sub
+        End Try
         Dim fore As Brush
         If Left(schema, 9) = "Gradient " Then
             BrdHeader.Background = New LinearGradientBrush(Colors.White, back, 90)
