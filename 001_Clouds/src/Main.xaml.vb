@@ -310,25 +310,10 @@ Partial Public Class Main
     Friend WithEvents MnuSelectconnection As System.Windows.Controls.MenuItem
     Friend WithEvents MnuDefaulConnection As System.Windows.Controls.MenuItem
     Friend WithEvents MnuMaintenanceConnection As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuOpendatabaseAlbatross As System.Windows.Controls.MenuItem
     Friend WithEvents MnuNewDataBase As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuOpenDefaultGroup As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuClearAll As New System.Windows.Controls.MenuItem
     Friend WithEvents MnuOverview As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowerNewTab As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowerCloseTab As New System.Windows.Controls.MenuItem
     Friend WithEvents MnuCloseApp As System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserAddToFavorites As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPassWord As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPersonal As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPrint As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserSaveAs As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserRefresh As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserPrintPreview As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuBrowserFind As New System.Windows.Controls.MenuItem
-    Friend WithEvents MnuRegistration As New System.Windows.Controls.MenuItem
     Friend WithEvents StpMnu_NewsPages As New System.Windows.Controls.StackPanel
-    Friend WithEvents ImgMnu_NewsPages As New System.Windows.Controls.Image
     Friend WithEvents StpmnuRssFeedBuilder As New System.Windows.Controls.StackPanel
     Friend WithEvents ImgMnuDefaultSearch As System.Windows.Controls.Image
     Friend WithEvents ImgMnuClearAll As System.Windows.Controls.Image
@@ -346,9 +331,6 @@ Partial Public Class Main
     Friend WithEvents StpmnuHistory As New System.Windows.Controls.StackPanel
     Friend WithEvents stpBox As System.Windows.UIElement
     Friend WithEvents imgStart As New System.Windows.Controls.Image
-    Friend WithEvents TxtDatabase As New System.Windows.Controls.TextBlock
-    Friend WithEvents TxtUser As New System.Windows.Controls.TextBlock
-    Friend WithEvents TxtLicence As New System.Windows.Controls.TextBlock
 #End Region
 
 End Class

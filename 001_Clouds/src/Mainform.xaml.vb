@@ -18,7 +18,7 @@ Partial Public Class Main
     ''' section too. Each icon handler only forwards to its
     ''' ImgMakeVisible routine and ignores sender and e, so the behaviour lives in that routine.
     ''' </summary>
-    Private Sub ImgMnu_NewsPages_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnu_NewsPages.MouseDown
+    Private Sub ImgMnu_NewsPages_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnu_NewsPages.PreviewMouseDown
         ImgMakeVisibleRssFeedAction()
     End Sub
     Private Sub ImgMnuSearchPage_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ImgMnuSearchPage.PreviewMouseDown
@@ -84,6 +84,84 @@ Partial Public Class Main
     Private Sub MnuCloseApp_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuCloseApp.Click
         closeApp()
     End Sub
+    Private Sub MnuBrowserPrint_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserPrint.Click
+        BrowserPrint()
+    End Sub
+    Private Sub MnuBrowserPrintPreview_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserPrintPreview.Click
+        BrowserPrintPreview()
+    End Sub
+    Private Sub MnuBrowserSaveAs_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserSaveAs.Click
+        BrowserSaveAs()
+    End Sub
+    Private Sub MnuBrowserFind_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserFind.Click
+        BrowserFind()
+    End Sub
+    Private Sub MnuBrowserRefresh_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserRefresh.Click
+        BrowserRefresh()
+    End Sub
+    Private Sub MnuBrowserAddToFavorites_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserAddToFavorites.Click
+        BrowserAddToFavorites()
+    End Sub
+    Private Sub MnuBrowserPassWord_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserPassWord.Click
+        BrowserPassWord()
+    End Sub
+    Private Sub MnuBrowserPersonal_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuBrowserPersonal.Click
+        BrowserPersonal()
+    End Sub
+    Private Sub MnuLogonUser_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuLogonUser.Click
+        LogonUser()
+    End Sub
+    Private Sub MnuAdministrationUsers_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuAdministrationUsers.Click
+        AdministrationUsers()
+    End Sub
+    Private Sub MnuopenPassWordScreen_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuopenPassWordScreen.Click
+        openPassWordScreen()
+    End Sub
+    Private Sub MnuMaintenanceCategories_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuMaintenanceCategories.Click
+        MaintenanceCategories()
+    End Sub
+    Private Sub MnuShowBrowserList_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuShowBrowserList.Click
+        ShowBrowserList()
+    End Sub
+    Private Sub MnuTranslations_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuTranslations.Click
+        Translations()
+    End Sub
+    Private Sub MnuWebsiteBuilder_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuWebsiteBuilder.Click
+        WebsiteBuilder()
+    End Sub
+    Private Sub MnuMaintenanceSearchFeed_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuMaintenanceSearchFeed.Click
+        MaintenanceSearchFeed()
+    End Sub
+    Private Sub MnuRssFeedsMaintenance_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuRssFeedsMaintenance.Click
+        RssFeedsMaintenance()
+    End Sub
+    Private Sub MnuShowRssFeedBuilder_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuShowRssFeedBuilder.Click
+        ShowRssFeedBuilder()
+    End Sub
+    Private Sub MnuClickRegistration_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuClickRegistration.Click
+        ClickRegistration()
+    End Sub
+    Private Sub MnuClickRegistrationStatistics_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuClickRegistrationStatistics.Click
+        ClickRegistrationStatistics()
+    End Sub
+    Private Sub MnuDeleteHistoryRssfeeds_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuDeleteHistoryRssfeeds.Click
+        DeleteHistoryRssFeeds()
+    End Sub
+    Private Sub MnuUSBStickVersion_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuUSBStickVersion.Click
+        USBStickVersion()
+    End Sub
+    Private Sub MnuLoadfavorites_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuLoadfavorites.Click
+        Loadfavorites()
+    End Sub
+    Private Sub MnuRegistration_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuRegistration.Click
+        registration()
+    End Sub
+    Private Sub MnuInternetOptions_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuInternetOptions.Click
+        InternetOptions()
+    End Sub
+    Private Sub MnuPrivacyReport_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MnuPrivacyReport.Click
+        PrivacyReport()
+    End Sub
 #End Region
 
 #Region " Menus of the window "
@@ -136,6 +214,7 @@ Partial Public Class Main
         ScreenControls.TileSize = ScrNewTile.TileSizes.Large
     End Sub
     Private Sub DpSelection_SizeChanged(ByVal sender As System.Object, ByVal e As System.Windows.SizeChangedEventArgs)
+        BrdNavigate.Height = DpSelection.ActualHeight
     End Sub
 #End Region
 
