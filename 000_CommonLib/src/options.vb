@@ -121,12 +121,15 @@ Partial Public Class options
         End Set
     End Property
 
+    ''' <summary>
+    ''' Kept per user on this computer, not in a database: the start reads it before any database is open.
+    ''' </summary>
     Public Shared Property ConnectionDatabase As String
         Get
-            Return Read(Of String)(MapDocuments & "connections.alb")
+            Return GetSetting("Clouds", "Settings", "ConnectionDatabase", MapDocuments & "connections.alb")
         End Get
         Set(ByVal value As String)
-            Write(value)
+            SaveSetting("Clouds", "Settings", "ConnectionDatabase", value)
         End Set
     End Property
 
@@ -303,7 +306,7 @@ Partial Public Class options
 
     Public Shared Property PreOpen As Boolean
         Get
-            Return Read(Of Boolean)(False)
+            Return Read(Of Boolean)(True)
         End Get
         Set(ByVal value As Boolean)
             Write(value)

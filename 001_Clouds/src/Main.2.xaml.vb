@@ -429,7 +429,7 @@ Partial Public Class Main
 
             addField("ALTER TABLE ScreenSettings  ADD COLUMN PhoneExe TEXT(150) ")
             addField("ALTER TABLE ScreenSettings  ADD COLUMN PhoneCommand TEXT(50) ")
-            addField("ALTER TABLE ScreenSettings  ADD COLUMN MapDocumentsTEXT(150) ")
+            addField("ALTER TABLE ScreenSettings  ADD COLUMN MapDocuments TEXT(150) ")
             addField("ALTER TABLE ScreenSettings  ADD COLUMN CheckCloudWebsite Bit ")
             addField("ALTER TABLE ScreenSettings  ADD COLUMN StartPage TEXT(150) ")
 

@@ -67,16 +67,29 @@ Partial Public Class Main
         End If
     End Sub
     ''' <summary>
-    ''' Writes every group with its favourites, clouds, feeds, maps, programs and favourite groups to
-    ''' one XML file, the kind ImportXMLFile reads back.
+    ''' Writes every group with its favourites, clouds, feeds, maps, programs and favourite groups,
+    ''' and every search robot, translation and search feed, to one XML file, the kind
+    ''' ImportXMLFile reads back. The file is written once, at the end.
     ''' </summary>
     Public Sub ExportDatabase()
-        Dim Groups As New Crm.ClsGroups
-        Dim Dvw As DataView = Groups.GetListGroups("")
         Dim Export As New Crm.ExportBuisiness
+        Dim Dvw As DataView = New Crm.ClsGroups().GetListGroups("")
         For i As Integer = 0 To Dvw.Count - 1
-            Export.ExportGroups(Dvw(i)("GroupID"), i = Dvw.Count - 1)
+            Export.ExportGroups(Dvw(i)("GroupID"), False)
         Next
+        Dvw = New Crm.ClsSearchRobots().GetListSearchRobots("")
+        For i As Integer = 0 To Dvw.Count - 1
+            Export.ExportSearchRobots(Dvw(i)("SearchRobotsID"), False)
+        Next
+        Dvw = New Crm.ClsTranslations().GetListTranslations("")
+        For i As Integer = 0 To Dvw.Count - 1
+            Export.ExportTranslations(Dvw(i)("TranslationsID"), False)
+        Next
+        Dvw = New Crm.ClsSearchFeed().GetListSearchFeed("")
+        For i As Integer = 0 To Dvw.Count - 1
+            Export.ExportSearchFeed(Dvw(i)("SearchFeedID"), False)
+        Next
+        Export.writeToFile()
     End Sub
 
     ''' <summary>
@@ -103,6 +116,7 @@ Partial Public Class Main
             Dim File As String = Crm.ClsGlobal.MSAccesFile
             Dim Compacted As String = File & ".compact"
             Crm.ClsGlobal.CloseConnection()
+            System.Data.OleDb.OleDbConnection.ReleaseObjectPool()
             Dim Engine As Object = CreateObject("DAO.DBEngine.120")
             Engine.CompactDatabase(File, Compacted)
             System.IO.File.Delete(File)
@@ -155,6 +169,10 @@ Partial Public Class Main
                 ' The new database is a copy of new.alb from the program folder. LastUser is
                 ' cleared first, so the previous user is not carried into the new file.
                 FileCopy(CommonLib.CommonFunctions.plusbar(Pad) & "new.alb", CommonLib.Dialog.FileName)
+                Dim conn As New Crm.ClsConnections(Crm.ClsGlobal.ConnectionDatabase)
+                conn.Name = System.IO.Path.GetFileNameWithoutExtension(CommonLib.Dialog.FileName)
+                conn.AccesDatabase = CommonLib.Dialog.FileName
+                conn.AddNew()
                 options.Database = CommonLib.Dialog.FileName
                 options.Encryption = False
                 setDatabase(False, System.IO.Path.GetFileNameWithoutExtension(CommonLib.Dialog.FileName))

@@ -6,6 +6,11 @@ Imports DataBase
 Public Class ExportBuisiness
     Private export As New Export
 
+    ''' <summary>Writes what the calls before have collected, once.</summary>
+    Function writeToFile()
+        export.writeToFile()
+    End Function
+
     Function ExportSearchFeed(ByVal SearchFeedId As Guid, ByVal write As Boolean)
         Dim target As New ClsSearchFeed
         target.Fetch(SearchFeedId)
