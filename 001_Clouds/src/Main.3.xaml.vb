@@ -498,11 +498,7 @@ Partial Public Class Main
                             Dim Url As New CommonLib.ClsUrl(Programs.InstallationFile, options.Mapicons)
                             If Url.isURl AndAlso clsMessageBox.MessageBoxYesNo("The Program is not installated on your computer. Do you want to go to the download page now?", "Installation", Me) Then
                                 CopyInstallationKey(Programs.InstallationKey)
-                                Dim addItem As New TabItem
-                                addItem.ControlType = TypeControl.WebBrowser
-                                ColTabItems.AddAndLoad(addItem)
-                                ColTabItems.BasicTabControl.SelectedIndex = ColTabItems.Count - 1
-                                setPriority(ColTabItems.Count - 1)
+                                AddToTabUrl(Programs.InstallationFile, Programs.Name)
                             End If
 
                         End If
@@ -628,10 +624,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub openRssFeedActionSelection(ByVal RssFeedID As Guid)
-        Dim ClsRssFeed As New Crm.ClsRssFeed
-        If ClsRssFeed.Fetch(RssFeedID) Then
-            AddToTabUrlRssFeed(ClsRssFeed.Url, ClsRssFeed.Name)
-        End If
+
     End Sub
 
 

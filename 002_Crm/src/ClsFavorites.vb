@@ -32,6 +32,7 @@ Public Class ClsFavorites
     Private _Checked As Boolean
     Private _SearchInSite As String = ""
     Private _ExcludeMultiSearh As Boolean
+    Private _PrivateItem As Boolean
 
     ' Connection
     Public SqlConnection As New OleDbConnection
@@ -260,6 +261,9 @@ Public Class ClsFavorites
         'ExcludeMultiSearh
         myCommand.Parameters.Add(New OleDbParameter("ExcludeMultiSearh", OleDbType.Boolean))
         myCommand.Parameters("ExcludeMultiSearh").Value = ExcludeMultiSearh
+        'PrivateItem
+        myCommand.Parameters.Add(New OleDbParameter("PrivateItem", OleDbType.Boolean))
+        myCommand.Parameters("PrivateItem").Value = PrivateItem
     End Sub
 
     ''' <summary>
@@ -296,7 +300,8 @@ Public Class ClsFavorites
                 strSQL += "[CloudNewWindow] = @CloudNewWindow,"
                 strSQL += "[Checked] = @Checked,"
                 strSQL += "[SearchInSite] = @SearchInSite,"
-                strSQL += "[ExcludeMultiSearh] = @ExcludeMultiSearh"
+                strSQL += "[ExcludeMultiSearh] = @ExcludeMultiSearh,"
+                strSQL += "[PrivateItem] = @PrivateItem"
             Else
                 strSQL += "[Name] = ?,"
                 strSQL += "[Url] = ?,"
@@ -316,7 +321,8 @@ Public Class ClsFavorites
                 strSQL += "[CloudNewWindow] = ?,"
                 strSQL += "[Checked] = ?,"
                 strSQL += "[SearchInSite] = ?,"
-                strSQL += "[ExcludeMultiSearh] = ?"
+                strSQL += "[ExcludeMultiSearh] = ?,"
+                strSQL += "[PrivateItem] = ?"
             End If
             If ClsGlobal.IsSqlServer = False Then
                 strSQL = strSQL & " Where [FavoriteID] = @FavoriteID"
@@ -374,7 +380,8 @@ Public Class ClsFavorites
         strSQL += "  [CloudNewWindow],"
         strSQL += "  [Checked],"
         strSQL += "  [SearchInSite],"
-        strSQL += "  [ExcludeMultiSearh])"
+        strSQL += "  [ExcludeMultiSearh],"
+        strSQL += "  [PrivateItem])"
         If ClsGlobal.IsSqlServer = False Then
             strSQL += " Values ( @FavoriteID , "
             strSQL += " @Name , "
@@ -395,7 +402,8 @@ Public Class ClsFavorites
             strSQL += " @CloudNewWindow , "
             strSQL += " @Checked , "
             strSQL += " @SearchInSite , "
-            strSQL += " @ExcludeMultiSearh )"
+            strSQL += " @ExcludeMultiSearh , "
+            strSQL += " @PrivateItem )"
         Else
             strSQL += " Values ( ?, "
             strSQL += " ?, " 'Name
@@ -416,7 +424,8 @@ Public Class ClsFavorites
             strSQL += " ?, " 'CloudNewWindow
             strSQL += " ?, " 'Checked
             strSQL += " ?, " 'SearchInSite
-            strSQL += " ?)" 'ExcludeMultiSearh
+            strSQL += " ?, " 'ExcludeMultiSearh
+            strSQL += " ?)" 'PrivateItem
         End If
 
         Dim myCommand As New OleDbCommand(strSQL, SqlConnection)
@@ -538,6 +547,9 @@ Public Class ClsFavorites
                     End If
                     If Not IsDBNull(dvw(0).Item("ExcludeMultiSearh")) Then
                         ExcludeMultiSearh = Convert.ToBoolean(dvw(0).Item("ExcludeMultiSearh"))
+                    End If
+                    If Not IsDBNull(dvw(0).Item("PrivateItem")) Then
+                        PrivateItem = Convert.ToBoolean(dvw(0).Item("PrivateItem"))
                     End If
                     Fetch = True
                 End If
@@ -758,6 +770,15 @@ Public Class ClsFavorites
         End Set
     End Property
 
+    Public Property PrivateItem() As Boolean
+        Get
+            Return _PrivateItem
+        End Get
+        Set(ByVal Value As Boolean)
+            _PrivateItem = Value
+        End Set
+    End Property
+
     ''' <summary>
     ''' Deletes by the current FavoriteID. True means the statement ran, even if no row had that
     ''' key.
@@ -835,6 +856,7 @@ Public Class ClsFavorites
         Checked = False
         SearchInSite = ""
         ExcludeMultiSearh = False
+        PrivateItem = False
         GetDefaulValues()
     End Sub
 
@@ -972,6 +994,9 @@ Public Class ClsFavorites
                     If Not IsDBNull(Dvw(x).Item("ExcludeMultiSearh")) Then
                         ExcludeMultiSearh = Dvw(x).Item("ExcludeMultiSearh")
                     End If
+                End If
+                If FieldExist("PrivateItem", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
+                    PrivateItem = Dvw(x).Item("PrivateItem")
                 End If
                 ' The result is not checked; a failed insert leaves only ErrorMessage.
                 AddNew()

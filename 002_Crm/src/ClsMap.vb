@@ -17,6 +17,8 @@ Public Class ClsMap
     Private _WidthTab As Long
     Private _Hidden As Boolean
     Private _ImageBlock As String = ""
+    Private _UserID As Guid
+    Private _PrivateItem As Boolean
 
     ' Connection
     Public SqlConnection As New OleDbConnection
@@ -202,6 +204,12 @@ Public Class ClsMap
         Else
             myCommand.Parameters("ImageBlock").Value = DBNull.Value
         End If
+        'UserID
+        myCommand.Parameters.Add(New OleDbParameter("UserID", OleDbType.Guid))
+        myCommand.Parameters("UserID").Value = UserID
+        'PrivateItem
+        myCommand.Parameters.Add(New OleDbParameter("PrivateItem", OleDbType.Boolean))
+        myCommand.Parameters("PrivateItem").Value = PrivateItem
     End Sub
 
     ''' <summary>
@@ -227,7 +235,9 @@ Public Class ClsMap
                 strSQL += "[GroupID] = @GroupID,"
                 strSQL += "[WidthTab] = @WidthTab,"
                 strSQL += "[Hidden] = @Hidden,"
-                strSQL += "[ImageBlock] = @ImageBlock"
+                strSQL += "[ImageBlock] = @ImageBlock,"
+                strSQL += "[UserID] = @UserID,"
+                strSQL += "[PrivateItem] = @PrivateItem"
             Else
                 strSQL += "[Name] = ?,"
                 strSQL += "[Map] = ?,"
@@ -236,7 +246,9 @@ Public Class ClsMap
                 strSQL += "[GroupID] = ?,"
                 strSQL += "[WidthTab] = ?,"
                 strSQL += "[Hidden] = ?,"
-                strSQL += "[ImageBlock] = ?"
+                strSQL += "[ImageBlock] = ?,"
+                strSQL += "[UserID] = ?,"
+                strSQL += "[PrivateItem] = ?"
             End If
             If ClsGlobal.IsSqlServer = False Then
                 strSQL = strSQL & " Where [MapID] = @MapID"
@@ -281,7 +293,9 @@ Public Class ClsMap
         strSQL += "  [GroupID],"
         strSQL += "  [WidthTab],"
         strSQL += "  [Hidden],"
-        strSQL += "  [ImageBlock])"
+        strSQL += "  [ImageBlock],"
+        strSQL += "  [UserID],"
+        strSQL += "  [PrivateItem])"
         If ClsGlobal.IsSqlServer = False Then
             strSQL += " Values ( @MapID , "
             strSQL += " @Name , "
@@ -291,7 +305,9 @@ Public Class ClsMap
             strSQL += " @GroupID , "
             strSQL += " @WidthTab , "
             strSQL += " @Hidden , "
-            strSQL += " @ImageBlock )"
+            strSQL += " @ImageBlock , "
+            strSQL += " @UserID , "
+            strSQL += " @PrivateItem )"
         Else
             strSQL += " Values ( ?, "
             strSQL += " ?, " 'Name
@@ -301,7 +317,9 @@ Public Class ClsMap
             strSQL += " ?, " 'GroupID
             strSQL += " ?, " 'WidthTab
             strSQL += " ?, " 'Hidden
-            strSQL += " ?)" 'ImageBlock
+            strSQL += " ?, " 'ImageBlock
+            strSQL += " ?, " 'UserID
+            strSQL += " ?)" 'PrivateItem
         End If
 
         Dim myCommand As New OleDbCommand(strSQL, SqlConnection)
@@ -389,6 +407,12 @@ Public Class ClsMap
                     End If
                     If Not IsDBNull(dvw(0).Item("ImageBlock")) Then
                         ImageBlock = Convert.ToString(dvw(0).Item("ImageBlock"))
+                    End If
+                    If Not IsDBNull(dvw(0).Item("UserID")) Then
+                        UserID = New Guid(Convert.ToString(dvw(0).Item("UserID")))
+                    End If
+                    If Not IsDBNull(dvw(0).Item("PrivateItem")) Then
+                        PrivateItem = Convert.ToBoolean(dvw(0).Item("PrivateItem"))
                     End If
                     Fetch = True
                 End If
@@ -504,6 +528,24 @@ Public Class ClsMap
         End Set
     End Property
 
+    Public Property UserID() As Guid
+        Get
+            Return _UserID
+        End Get
+        Set(ByVal Value As Guid)
+            _UserID = Value
+        End Set
+    End Property
+
+    Public Property PrivateItem() As Boolean
+        Get
+            Return _PrivateItem
+        End Get
+        Set(ByVal Value As Boolean)
+            _PrivateItem = Value
+        End Set
+    End Property
+
     ''' <summary>
     ''' Deletes by the current MapID. True means the statement ran, even if no row had that key.
     ''' </summary>
@@ -542,6 +584,8 @@ Public Class ClsMap
         WidthTab = 0
         Hidden = False
         ImageBlock = ""
+        UserID = System.Guid.Empty
+        PrivateItem = False
     End Sub
 
     ''' <summary>
@@ -593,6 +637,12 @@ Public Class ClsMap
                     If Not IsDBNull(Dvw(x).Item("ImageBlock")) Then
                         ImageBlock = Dvw(x).Item("ImageBlock")
                     End If
+                End If
+                If FieldExist("UserID", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("UserID")) Then
+                    UserID = New Guid(CStr(Dvw(x).Item("UserID")))
+                End If
+                If FieldExist("PrivateItem", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
+                    PrivateItem = Dvw(x).Item("PrivateItem")
                 End If
                 ' The result is not checked; a failed insert leaves only ErrorMessage.
                 AddNew()

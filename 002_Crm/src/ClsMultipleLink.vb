@@ -17,6 +17,7 @@ Public Class ClsMultipleLink
     Private _LinksSameTab As Boolean
     Private _RemoveTabs As Boolean
     Private _ImageBlock As String = ""
+    Private _PrivateItem As Boolean
 
     Public SqlConnection As New OleDbConnection
     ''' <summary>
@@ -185,7 +186,7 @@ Public Class ClsMultipleLink
             OpenConnection()
             Dim strSQL As String
             strSQL = "Update MultipleLink Set [Name] = ?, [UserID] = ?, [GroupID] = ?, [OneTabItems] = ?, " & _
-                     "[OneTabView] = ?, [FitOnePage] = ?, [LinksSameTab] = ?, [RemoveTabs] = ?, [ImageBlock] = ? " & _
+                     "[OneTabView] = ?, [FitOnePage] = ?, [LinksSameTab] = ?, [RemoveTabs] = ?, [ImageBlock] = ?, [PrivateItem] = ? " & _
                      "Where [MutipleLinkID] = ?"
             Dim myCommand As New OleDbCommand(strSQL, SqlConnection)
             AddParameters(myCommand)
@@ -209,8 +210,8 @@ Public Class ClsMultipleLink
         OpenConnection()
         Dim strSQL As String
         strSQL = "Insert Into MultipleLink ( [MutipleLinkID], [Name], [UserID], [GroupID], [OneTabItems], " & _
-                 "[OneTabView], [FitOnePage], [LinksSameTab], [RemoveTabs], [ImageBlock]) " & _
-                 "Values ( ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+                 "[OneTabView], [FitOnePage], [LinksSameTab], [RemoveTabs], [ImageBlock], [PrivateItem]) " & _
+                 "Values ( ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
         Dim myCommand As New OleDbCommand(strSQL, SqlConnection)
         myCommand.Parameters.Add(New OleDbParameter("MutipleLinkID", OleDbType.Guid, 8, "MutipleLinkID"))
         If NoNewGuid = False Then
@@ -245,6 +246,7 @@ Public Class ClsMultipleLink
         AddBoolean(myCommand, "LinksSameTab", LinksSameTab)
         AddBoolean(myCommand, "RemoveTabs", RemoveTabs)
         AddText(myCommand, "ImageBlock", ImageBlock)
+        AddBoolean(myCommand, "PrivateItem", PrivateItem)
     End Sub
 
     Private Sub AddText(ByVal myCommand As OleDbCommand, ByVal ParameterName As String, ByVal Value As String)
@@ -289,6 +291,9 @@ Public Class ClsMultipleLink
                     End If
                     If Not IsDBNull(dvw(0).Item("UserID")) Then
                         UserID = New Guid(Convert.ToString(dvw(0).Item("UserID")))
+                    End If
+                    If Not IsDBNull(dvw(0).Item("PrivateItem")) Then
+                        PrivateItem = Convert.ToBoolean(dvw(0).Item("PrivateItem"))
                     End If
                     If Not IsDBNull(dvw(0).Item("GroupID")) Then
                         GroupID = New Guid(Convert.ToString(dvw(0).Item("GroupID")))
@@ -361,6 +366,7 @@ Public Class ClsMultipleLink
         LinksSameTab = False
         RemoveTabs = False
         ImageBlock = ""
+        PrivateItem = False
         GetDefaulValues()
     End Sub
 
@@ -378,6 +384,9 @@ Public Class ClsMultipleLink
                 End If
                 If FieldExist("UserID", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("UserID")) Then
                     UserID = New Guid(CStr(Dvw.Item(x).Item("UserID")))
+                End If
+                If FieldExist("PrivateItem", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
+                    PrivateItem = Dvw.Item(x).Item("PrivateItem")
                 End If
                 If FieldExist("GroupID", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("GroupID")) Then
                     GroupID = New Guid(CStr(Dvw.Item(x).Item("GroupID")))
@@ -456,6 +465,15 @@ Public Class ClsMultipleLink
         End Get
         Set(ByVal Value As Guid)
             _UserID = Value
+        End Set
+    End Property
+
+    Public Property PrivateItem() As Boolean
+        Get
+            Return _PrivateItem
+        End Get
+        Set(ByVal Value As Boolean)
+            _PrivateItem = Value
         End Set
     End Property
 

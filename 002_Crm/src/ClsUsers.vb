@@ -32,7 +32,7 @@ Public Class ClsUsers
     Public Property Free4 As String = ""
     Public Property Free5 As String = ""
 
-    ' The text columns in the order Update and AddNew write them.
+    ' The text columns in the order Update writes them.
     Private Shared ReadOnly TextColumns As String() = {"Name", "FirstName", "Logon", "PassWord", "Email",
         "SecondEmail", "CompanyName", "JobTitle", "Street", "Zip", "City", "State", "Country", "PhoneHome",
         "PhoneWork", "MobilePhone", "Fax", "WebsiteHome", "WebsiteProf", "Free1", "Free2", "Free3", "Free4", "Free5"}
@@ -153,34 +153,6 @@ Public Class ClsUsers
             Update = True
         Catch objException As OleDbException
             Update = False
-            ErrorMessage = objException.Message
-        End Try
-        Closeconnection()
-    End Function
-
-    ''' <summary>
-    ''' Writes a new row under a fresh UserID, which is copied back into UserID.
-    ''' </summary>
-    Public Function AddNew() As Boolean
-        Try
-            OpenConnection()
-            Dim strSql As String = "Insert Into Users ([UserID], [UserGroupID]"
-            Dim strValues As String = "Values (?, ?"
-            For Each Column As String In TextColumns
-                strSql &= ", [" & Column & "]"
-                strValues &= ", ?"
-            Next
-            strSql &= ") " & strValues & ")"
-            Dim myCommand As New OleDbCommand(strSql, SqlConnection)
-            Dim NewGuid As Guid = Guid.NewGuid
-            myCommand.Parameters.Add(New OleDbParameter("UserID", OleDbType.Guid)).Value = NewGuid
-            myCommand.Parameters.Add(New OleDbParameter("UserGroupID", OleDbType.Guid)).Value = UserGroupID
-            AddTextParameters(myCommand)
-            myCommand.ExecuteNonQuery()
-            UserID = NewGuid
-            AddNew = True
-        Catch objException As OleDbException
-            AddNew = False
             ErrorMessage = objException.Message
         End Try
         Closeconnection()

@@ -124,6 +124,7 @@ Partial Public Class CtrlFavoritesDetail
             Case Mode.Addnew
                 ' A new favorite belongs to the current user.
                 Favorites.UserID = user.UserID
+                Favorites.PrivateItem = user.PrivateItem
                 If Not Favorites.AddNew() Then
                     MsgBox(Favorites.ErrorMessage, MsgBoxStyle.OkOnly, "Add new Error")
                     Return False

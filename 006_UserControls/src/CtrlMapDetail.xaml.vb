@@ -108,6 +108,9 @@ Partial Public Class CtrlMapDetail
                     Return False
                 End If
             Case Mode.Addnew
+                ' A new map belongs to the current user.
+                Map.UserID = user.UserID
+                Map.PrivateItem = user.PrivateItem
                 If Not Map.AddNew() Then
                     MsgBox(Map.ErrorMessage, MsgBoxStyle.OkOnly, "Add new Error")
                     Return False

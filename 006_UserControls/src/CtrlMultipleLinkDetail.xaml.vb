@@ -112,6 +112,7 @@ Partial Public Class CtrlMultipleLinkDetail
             Case Mode.Addnew
                 ' A new collection belongs to the current user.
                 MultipleLink.UserID = user.UserID
+                MultipleLink.PrivateItem = user.PrivateItem
                 If Not MultipleLink.AddNew() Then
                     MsgBox(MultipleLink.ErrorMessage, MsgBoxStyle.OkOnly, "Add new Error")
                     Return False

@@ -196,7 +196,6 @@ Partial Public Class CtrlRssFeedActionSelection
         If fullScreen = True Then
             FullScreenMode = True
             RssFeedIDCurrent = RssFeedID
-            stpClicl(RssFeedID)
             currentIndex = index
             For C As Int32 = 0 To stpFeeds.Children.Count - 1 Step 1
                 If C <> index Then

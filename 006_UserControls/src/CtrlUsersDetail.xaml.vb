@@ -4,21 +4,15 @@
 Partial Public Class CtrlUsersDetail
 
     ''' <summary>
-    ''' Raised with the saved record's UserID, or by Cancel after Save and New was used.
+    ''' Raised with the saved record's UserID.
     ''' </summary>
     Public Event HideScreenOk(ByVal UserID As Guid)
     Public Event HideScreenCancel()
 
-    Private Enum Mode
-        Update = 1
-        Addnew = 2
-    End Enum
-    Private status As Mode
-
     Public WordObject As String = "User"
 
     ''' <summary>
-    ''' Must be assigned by the host before ShowForAddNew or ShowForUpdate.
+    ''' Must be assigned by the host before ShowForUpdate.
     ''' </summary>
     Private _Users As Crm.ClsUsers
     Property Users() As Crm.ClsUsers
@@ -32,51 +26,7 @@ Partial Public Class CtrlUsersDetail
 
     Private _UserID As Guid
 
-    Public DefaulValues As New Hashtable
-
-    ''' <summary>
-    ''' Overlays preset values from DefaulValues onto the record. Keys are the property names;
-    ''' UserGroupID may be a Guid or its text.
-    ''' </summary>
-    Public Sub Correction()
-        If DefaulValues.ContainsKey("UserGroupID") Then Users.UserGroupID = New Guid(DefaulValues("UserGroupID").ToString)
-        If DefaulValues.ContainsKey("Name") Then Users.Name = CStr(DefaulValues("Name"))
-        If DefaulValues.ContainsKey("FirstName") Then Users.FirstName = CStr(DefaulValues("FirstName"))
-        If DefaulValues.ContainsKey("Logon") Then Users.Logon = CStr(DefaulValues("Logon"))
-        If DefaulValues.ContainsKey("PassWord") Then Users.PassWord = CStr(DefaulValues("PassWord"))
-        If DefaulValues.ContainsKey("Email") Then Users.Email = CStr(DefaulValues("Email"))
-        If DefaulValues.ContainsKey("SecondEmail") Then Users.SecondEmail = CStr(DefaulValues("SecondEmail"))
-        If DefaulValues.ContainsKey("CompanyName") Then Users.CompanyName = CStr(DefaulValues("CompanyName"))
-        If DefaulValues.ContainsKey("JobTitle") Then Users.JobTitle = CStr(DefaulValues("JobTitle"))
-        If DefaulValues.ContainsKey("Street") Then Users.Street = CStr(DefaulValues("Street"))
-        If DefaulValues.ContainsKey("Zip") Then Users.Zip = CStr(DefaulValues("Zip"))
-        If DefaulValues.ContainsKey("City") Then Users.City = CStr(DefaulValues("City"))
-        If DefaulValues.ContainsKey("State") Then Users.State = CStr(DefaulValues("State"))
-        If DefaulValues.ContainsKey("Country") Then Users.Country = CStr(DefaulValues("Country"))
-        If DefaulValues.ContainsKey("PhoneHome") Then Users.PhoneHome = CStr(DefaulValues("PhoneHome"))
-        If DefaulValues.ContainsKey("PhoneWork") Then Users.PhoneWork = CStr(DefaulValues("PhoneWork"))
-        If DefaulValues.ContainsKey("MobilePhone") Then Users.MobilePhone = CStr(DefaulValues("MobilePhone"))
-        If DefaulValues.ContainsKey("Fax") Then Users.Fax = CStr(DefaulValues("Fax"))
-        If DefaulValues.ContainsKey("WebsiteHome") Then Users.WebsiteHome = CStr(DefaulValues("WebsiteHome"))
-        If DefaulValues.ContainsKey("WebsiteProf") Then Users.WebsiteProf = CStr(DefaulValues("WebsiteProf"))
-        If DefaulValues.ContainsKey("Free1") Then Users.Free1 = CStr(DefaulValues("Free1"))
-        If DefaulValues.ContainsKey("Free2") Then Users.Free2 = CStr(DefaulValues("Free2"))
-        If DefaulValues.ContainsKey("Free3") Then Users.Free3 = CStr(DefaulValues("Free3"))
-        If DefaulValues.ContainsKey("Free4") Then Users.Free4 = CStr(DefaulValues("Free4"))
-        If DefaulValues.ContainsKey("Free5") Then Users.Free5 = CStr(DefaulValues("Free5"))
-    End Sub
-
-    Sub ShowForAddNew()
-        status = Mode.Addnew
-        ' Correction runs after Clear, or the preset values would be wiped.
-        Users.Clear()
-        Correction()
-        PutInformationOnTheSreen()
-        txtTitleForm.Text = "Add new " & WordObject
-    End Sub
-
     Sub ShowForUpdate(ByVal UserID As Guid)
-        status = Mode.Update
         ' Kept so that save can fetch this record again before writing.
         _UserID = UserID
         Users.Fetch(UserID)
@@ -118,8 +68,8 @@ Partial Public Class CtrlUsersDetail
     Function save() As Boolean
         If Not CheckInput() Then Return False
         save = True
-        ' In update mode the stored record is fetched again, so UserGroupID keeps its stored value.
-        If status = Mode.Update Then Users.Fetch(_UserID)
+        ' The stored record is fetched again, so UserGroupID keeps its stored value.
+        Users.Fetch(_UserID)
 
         Users.Name = TxtName.Text
         Users.FirstName = TxtFirstName.Text
@@ -146,18 +96,10 @@ Partial Public Class CtrlUsersDetail
         Users.Free4 = TxtFree4.Text
         Users.Free5 = TxtFree5.Text
 
-        Select Case status
-            Case Mode.Update
-                If Not Users.Update() Then
-                    MsgBox(Users.ErrorMessage, MsgBoxStyle.OkOnly, "Update Error")
-                    Return False
-                End If
-            Case Mode.Addnew
-                If Not Users.AddNew() Then
-                    MsgBox(Users.ErrorMessage, MsgBoxStyle.OkOnly, "Add new Error")
-                    Return False
-                End If
-        End Select
+        If Not Users.Update() Then
+            MsgBox(Users.ErrorMessage, MsgBoxStyle.OkOnly, "Update Error")
+            Return False
+        End If
     End Function
 
     Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOK.Click
@@ -166,12 +108,7 @@ Partial Public Class CtrlUsersDetail
     End Sub
 
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
-        ' After Save and New at least one record is written, so Cancel still reports OK.
-        If Not MultipeAdd Then
-            RaiseEvent HideScreenCancel()
-        Else
-            RaiseEvent HideScreenOk(Users.UserID)
-        End If
+        RaiseEvent HideScreenCancel()
     End Sub
 
     Function CheckInput() As Boolean
@@ -191,13 +128,5 @@ Partial Public Class CtrlUsersDetail
             speaker.Speak("" & ErrorMessage)
         End If
     End Function
-
-    Private Property MultipeAdd As Boolean
-
-    Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
-        If Not save() Then Exit Sub
-        MultipeAdd = True
-        ShowForAddNew()
-    End Sub
 
 End Class

@@ -67,10 +67,10 @@ Public Class Statistics
     End Sub
     Sub OpenByDate()
         Try
-            ' The date as mm/dd/yyyy (style 101 on SQL Server, Format on Access), so each row is one
-            ' calendar day with the time dropped.
-            Dim DayText As String = "Format(DateClick,'mm/dd/yyyy')"
-            If Crm.ClsGlobal.IsSqlServer() Then DayText = "convert(varchar,DateClick,101)"
+            ' The day of the click as a date (the time dropped), so each row is one calendar day and
+            ' the days sort by date, the last first.
+            Dim DayText As String = "DateValue(DateClick)"
+            If Crm.ClsGlobal.IsSqlServer() Then DayText = "convert(date,DateClick)"
             LstByDate.ItemsSource = Crm.ClsGlobal.Query("SELECT Count(*) as [count], " & DayText & " as [day] FROM ClickRegistration GROUP BY " & DayText & " order by " & DayText & " desc ")
         Catch
         End Try
