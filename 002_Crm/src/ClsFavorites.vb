@@ -995,8 +995,10 @@ Public Class ClsFavorites
                         ExcludeMultiSearh = Dvw(x).Item("ExcludeMultiSearh")
                     End If
                 End If
-                If FieldExist("PrivateItem", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
-                    PrivateItem = Dvw(x).Item("PrivateItem")
+                If FieldExist("PrivateItem", Dvw) Then
+                    If Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
+                        PrivateItem = Dvw(x).Item("PrivateItem")
+                    End If
                 End If
                 ' The result is not checked; a failed insert leaves only ErrorMessage.
                 AddNew()

@@ -638,11 +638,15 @@ Public Class ClsMap
                         ImageBlock = Dvw(x).Item("ImageBlock")
                     End If
                 End If
-                If FieldExist("UserID", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("UserID")) Then
-                    UserID = New Guid(CStr(Dvw(x).Item("UserID")))
+                If FieldExist("UserID", Dvw) Then
+                    If Not IsDBNull(Dvw(x).Item("UserID")) Then
+                        UserID = New Guid(CStr(Dvw(x).Item("UserID")))
+                    End If
                 End If
-                If FieldExist("PrivateItem", Dvw) AndAlso Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
-                    PrivateItem = Dvw(x).Item("PrivateItem")
+                If FieldExist("PrivateItem", Dvw) Then
+                    If Not IsDBNull(Dvw(x).Item("PrivateItem")) Then
+                        PrivateItem = Dvw(x).Item("PrivateItem")
+                    End If
                 End If
                 ' The result is not checked; a failed insert leaves only ErrorMessage.
                 AddNew()
