@@ -214,6 +214,9 @@ Public Class CtrlInternet
         If TypePage = ETypeBrowser.Folders Then
             BtnPrint.Opacity = 0.5
             BtnSearch.Opacity = 0.5
+        Else
+            BtnPrint.Opacity = 1
+            BtnSearch.Opacity = 1
         End If
     End Sub
 
@@ -324,6 +327,8 @@ Public Class CtrlInternet
                 If Url.ToUpper.StartsWith("FILE:///") Then
                     TypePage = ETypeBrowser.Folders
                     Title = Url
+                ElseIf TypePage = ETypeBrowser.Folders Then
+                    TypePage = ETypeBrowser.NormalPage
                 End If
                 Url = Url.Replace(vbCr, "")
                 Url = Url.Replace(vbLf, "")
@@ -403,7 +408,7 @@ Public Class CtrlInternet
 
     Public Event databaseOpen(ByVal database As String, ByVal Encription As Boolean)
     Public Sub AddToFavoriteLink(ByVal Url As String, name As String, type As String)
-        addTo(1, False)
+        addTo(0, False)
     End Sub
     Public StartRss As Boolean = False
     Public Sub DoDatabaseOpen(ByVal Database As String, ByVal Encription As Boolean)
@@ -750,7 +755,7 @@ Public Class CtrlInternet
         Try
 
             Clipboard.SetData(DataFormats.Text, Txt)
-            My.Computer.Keyboard.SendKeys(Txt, True)
+            My.Computer.Keyboard.SendKeys(System.Text.RegularExpressions.Regex.Replace(Txt, "[+^%~(){}\[\]]", "{$0}"), True)
         Catch ex As Exception
         End Try
     End Function
@@ -984,7 +989,7 @@ Public Class CtrlInternet
             x = Brw.Document.GetElementsByTagName("SCRIPT")
             If x.Count > 0 Then
                 For i As Integer = 0 To x.Count - 1
-                    Dim st As Integer = InStr(8, StrUrl, "/")
+                    Dim st As Integer = InStr(If(StrUrl.ToUpper.StartsWith("HTTPS://"), 9, 8), StrUrl, "/")
                     Dim NameUrl As String
                     If st <> 0 Then
                         NameUrl = Left(StrUrl, st - 1)
