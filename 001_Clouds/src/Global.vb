@@ -218,9 +218,9 @@ Public Class ClsLogon
     Property LogonPassWord As String
         Set(value As String)
             If value = "" Then
-                Brw.TBLogon.Visibility = Visibility.Collapsed
+                Brw.txtCopyPassWord.Visibility = Visibility.Collapsed
             Else
-                Brw.TBLogon.Visibility = Visibility.Visible
+                Brw.txtCopyPassWord.Visibility = Visibility.Visible
             End If
             _LogonPassWord = value
 
@@ -374,10 +374,12 @@ Public Class scripting
                 End If
                 IO.File.Delete(file)
                 Refresh.AllRefresh()
-            Catch
+            Catch exImport As Exception
+                If IO.File.Exists(file) Then IO.File.Delete(file)
+                NorviTia.clsMessageBox.MessageBoxOK("Error Import " + file + " " + exImport.Message, "Albatross Rss")
             End Try
         Catch ex As Exception
-
+            NorviTia.clsMessageBox.MessageBoxOK("Error Import " + ex.Message, "Albatross Rss")
         End Try
     End Sub
     Public Sub AddRssFeed(ByVal File As String, ByVal name As String, Encoding As String)
@@ -442,7 +444,8 @@ Public Class scripting
                 Case "3"
                     RaiseEvent DoDataBaseOpen(File, Encri)
             End Select
-        Catch
+        Catch ex As Exception
+            NorviTia.clsMessageBox.MessageBoxOK("Error Start Database " + ex.Message, "Start Database")
         End Try
     End Function
     Private Shared Function QuoteArgument(ByVal value As String) As String
