@@ -200,6 +200,7 @@ Module ConversionLines
                 Dim tagEndInd As Integer = InStr(tagStartInd + 1, txt, ">")
                 Dim closeTagStartInd As Integer = InStr(tagEndInd + 1, txt, "</")
                 Dim closeTagEndInd As Integer = InStr(closeTagStartInd + 1, txt, ">")
+                If closeTagEndInd = 0 Then closeTagEndInd = Len(txt)
                 If (tagEndInd) Then
                     If (tagStartInd > 1) Then
                         FoundText = True
@@ -227,7 +228,12 @@ Module ConversionLines
                             Dim element As New Run()
                             ' apply formatting here for the text
                             element.Foreground = Brushes.Blue
-                            element.Text = Mid(txt, tagEndInd + 1, closeTagStartInd - tagEndInd - 1)
+                            If closeTagStartInd Then
+                                element.Text = Mid(txt, tagEndInd + 1, closeTagStartInd - tagEndInd - 1)
+                            Else
+                                element.Text = Mid(txt, tagEndInd + 1)
+                                closeTagEndInd = Len(txt)
+                            End If
                             spn.Inlines.Add(New Bold(element))
                             txt = Mid(txt, closeTagEndInd + 1)
                         ' Any other tag is dropped together with everything up to the end of the
@@ -239,6 +245,9 @@ Module ConversionLines
                     If (txt = "") Then
                         Exit While
                     End If
+                Else
+                    spn.Inlines.Add(New Run(txt))
+                    Exit While
                 End If
             Else
                 ' Whatever is left without a "<" is added as plain text, even when it is empty.
@@ -299,7 +308,7 @@ Public Module GlobalMod
 
         If Len(_domainNameClean) > 8 Then
             Dim pp As Integer
-            pp = InStr(8, _domainNameClean, "/")
+            pp = InStr(If(_domainNameClean.ToUpper.StartsWith("HTTPS://"), 9, 8), _domainNameClean, "/")
             If pp Then
                 _domainNameClean = Left(_domainNameClean, pp - 1)
             Else
