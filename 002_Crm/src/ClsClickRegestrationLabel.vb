@@ -68,6 +68,7 @@ Public Class ClsClickRegestrationLabel
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Private _Sqlspecial As String = ""
@@ -109,7 +110,12 @@ Public Class ClsClickRegestrationLabel
         End If
         Dim da As New OleDbDataAdapter(MyCommand)
         Dim ds As New DataSet()
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             DvwDataView = ds.Tables(0).DefaultView
         End If
@@ -372,7 +378,7 @@ Public Class ClsClickRegestrationLabel
             OpenConnection()
             Dim SqlString As String
             ' This removes every row in the table.
-            SqlString = "Delete * From ClickRegestrationLabel "
+            SqlString = "Delete From ClickRegestrationLabel "
             Dim SqlCommand As New OleDbCommand(SqlString, SqlConnection)
             SqlCommand.ExecuteNonQuery()
             DeleteAll = True
@@ -438,9 +444,9 @@ Public Class ClsClickRegestrationLabel
         ' the first cached row is loaded by its Code.
         If Me.DvwClickRegestrationLabel.Count = 0 Then
             Me.GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CStr(CInt(DvwClickRegestrationLabel(0).Item("Code"))))
+            FetchFirst = Fetch(CStr(DvwClickRegestrationLabel(0).Item("Code")))
         End If
     End Function
     Public Sub GetDefaulValues()
