@@ -86,6 +86,7 @@ Public Class ClsClickRegistration
 
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -132,7 +133,12 @@ Public Class ClsClickRegistration
 
         SqlAdapter = New OleDbDataAdapter(SqlCommand)
         DApater = New DataSet
-        SqlAdapter.Fill(DApater)
+        Try
+            SqlAdapter.Fill(DApater)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If DApater.Tables.Count > 0 Then
             GetListClickRegistration = DApater.Tables(0).DefaultView()
@@ -361,7 +367,7 @@ Public Class ClsClickRegistration
         SqlCommand.Parameters.Add( _
                            New OleDbParameter("DateClick", OleDbType.Date, 8, "DateClick"))
         If DateClick = #12:00:00 AM# Then
-            SqlCommand.Parameters.Item("DateClick").Value = #12:00:00 AM#
+            SqlCommand.Parameters.Item("DateClick").Value = DBNull.Value
         Else
             SqlCommand.Parameters.Item("DateClick").Value = DateClick
         End If
@@ -385,8 +391,8 @@ Public Class ClsClickRegistration
             SqlCommand.ExecuteNonQuery()
             AddNew = True
 
-            ' The new row's ID is taken as the table's highest ID, read by a separate query after
-            ' the insert.
+            ' The new row's ID is the identity this connection's insert created, read by a
+            ' separate query after the insert.
             ClickRegestrationID = GetNewId()
         Catch SqlError As OleDbException
             Dim Message As String
@@ -599,7 +605,7 @@ Public Class ClsClickRegistration
             OpenConnection()
             Dim SqlText As String
             Dim CMyCommand As OleDbCommand
-            SqlText = "Delete * From ClickRegistration "
+            SqlText = "Delete From ClickRegistration "
             Dim CMyCommandText As String = SqlText
             CMyCommand = New OleDbCommand(CMyCommandText, SqlConnection)
             CMyCommand.ExecuteNonQuery()
@@ -647,9 +653,9 @@ Public Class ClsClickRegistration
     End Function
 
     ''' <summary>
-    ''' Returns the highest ClickRegestrationID in the table. On an empty table Max gives NULL, CInt
-    ''' throws, and the catch leaves the function at its default of 0. Any other failure also gives
-    ''' 0.
+    ''' Returns the ClickRegestrationID that the last insert on this connection created. Without
+    ''' one the value is NULL, CInt throws, and the catch leaves the function at its default of 0.
+    ''' Any other failure also gives 0.
     ''' </summary>
     Private Function GetNewId() As Long
         Try
@@ -659,7 +665,7 @@ Public Class ClsClickRegistration
             Dim Sqlcommand As New OleDbCommand
             Sqlcommand.Connection = SqlConnection
             Sqlcommand.CommandType = CommandType.Text
-            Sqlcommand = New OleDbCommand("Select Max(ClickRegestrationID) as MaxID From ClickRegistration", SqlConnection)
+            Sqlcommand = New OleDbCommand("Select @@IDENTITY as MaxID", SqlConnection)
             Dim Adapter As New OleDbDataAdapter(Sqlcommand)
             Dim DApater As New DataSet
             Adapter.Fill(DApater)
@@ -679,17 +685,17 @@ Public Class ClsClickRegistration
 
     ''' <summary>
     ''' An empty list causes a new row with default values to be inserted; otherwise the first row
-    ''' of the cached list is loaded. The return value is never assigned, so it is always False.
+    ''' of the cached list is loaded. It returns whether that insert or load succeeded.
     ''' </summary>
     Function FetchFirst() As Boolean
 
         If Me.DvwClickRegistration.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The row comes from the cached list, which may hold a filtered result from an earlier
             ' GetListClickRegistration call.
-            Fetch(CInt(Me.DvwClickRegistration.Item(0)("ClickRegestrationID")))
+            FetchFirst = Fetch(CInt(Me.DvwClickRegistration.Item(0)("ClickRegestrationID")))
         End If
     End Function
 
