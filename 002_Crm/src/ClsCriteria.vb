@@ -93,7 +93,7 @@ Public Class ClsCriteria
             Case False
                 SqlWhere = MainSql & " Where " & "(" + SqlMain + ")"
             Case True
-                SqlWhere = MainSql & " And " & "(" + SqlMain + ")"
+                SqlWhere = Left(MainSql, PositionWhere + 4) & " (" & Mid(MainSql, PositionWhere + 5) & ")" & " And " & "(" + SqlMain + ")"
         End Select
         SqlWhere += " " & OrderSql
         Return SqlWhere
@@ -141,22 +141,29 @@ Public Class ClsCriteria
     End Sub
 
     ''' <summary>
-    ''' Returns the 1-based position of the first case-insensitive match of Word. It returns -1 when
-    ''' there is no match or that first match sits inside a quoted literal. Later matches are not
-    ''' examined.
+    ''' Returns the 1-based position of the first case-insensitive match of Word that stands as a
+    ''' whole word outside any quoted literal. It returns -1 when there is no such match.
     ''' </summary>
     Private Function HasSqlWord(ByVal Word As String) As Integer
         Dim PositionSearch As Integer = 1
         Dim PositionWord As Integer = -1
         Dim p As Integer
-        p = InStr(PositionSearch, SqlBasic.ToUpper, Word.ToUpper, CompareMethod.Text)
-        If p <> 0 Then
-            If Not BetweenBrack(p) Then
+        Do
+            p = InStr(PositionSearch, SqlBasic.ToUpper, Word.ToUpper, CompareMethod.Text)
+            If p = 0 Then Exit Do
+            If Not BetweenBrack(p) AndAlso Not IsWordChar(p - 1) AndAlso Not IsWordChar(p + Word.Length) Then
                 PositionWord = p
+                Exit Do
             End If
-            PositionSearch += 1
-        End If
+            PositionSearch = p + 1
+        Loop
         Return PositionWord
+    End Function
+
+    Private Function IsWordChar(ByVal Position As Integer) As Boolean
+        If Position < 1 OrElse Position > SqlBasic.Length Then Return False
+        Dim c As Char = SqlBasic.Chars(Position - 1)
+        Return Char.IsLetterOrDigit(c) OrElse "_@#$[].".IndexOf(c) >= 0
     End Function
 
     ''' <summary>

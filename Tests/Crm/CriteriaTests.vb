@@ -39,7 +39,7 @@ Public Class CriteriaTests
     <Fact>
     Public Sub ClauseJoinsAnExistingWhereWithAndAndGoesBeforeOrderBy()
         Dim Sql As String = Secured("Select Clouds.* From Clouds Where Groups.GroupID = {guid {33333333-3333-3333-3333-333333333333}} Order By Sequence", False)
-        Assert.StartsWith("Select Clouds.* From Clouds Where Groups.GroupID = {guid {33333333-3333-3333-3333-333333333333}} And ( UserID =", Sql)
+        Assert.StartsWith("Select Clouds.* From Clouds Where ( Groups.GroupID = {guid {33333333-3333-3333-3333-333333333333}} ) And ( UserID =", Sql)
         Assert.EndsWith(") ) Order By Sequence", Sql)
     End Sub
 
