@@ -137,6 +137,7 @@ Public Class ClsRssFeed
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -163,7 +164,7 @@ Public Class ClsRssFeed
     Public Function GetListRssFeed(Optional ByVal Criteria As String = "") As DataView
         ' Loads the feed list with group and search-feed names joined in. Criteria is raw SQL
         ' placed after WHERE, so the caller must quote and escape any values in it, as UrlExist
-        ' does. The method has no Try, so database errors reach the caller.
+        ' does. Database errors close the connection and reach the caller.
         Dim Dvw As DataView
         ' Open connection.
         OpenConnection()
@@ -220,7 +221,12 @@ Public Class ClsRssFeed
 
         da = New OleDbDataAdapter(cmd)
         Ds = New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
@@ -313,10 +319,9 @@ Public Class ClsRssFeed
         ' leaves Update before Closeconnection runs.
         Try
             Dim cr As New CommonLib.CryptoCore
-            ' From here on Password holds the encrypted text, and only Fetch decrypts it again. A
-            ' second Update or AddNew on the same instance without a Fetch in between passes the
-            ' already encrypted text through EncryptString again.
-            Password = cr.EncryptString(Password)
+            ' The encrypted text goes only to the Password parameter; the Password property keeps
+            ' the plain text.
+            Dim EncryptedPassword As String = cr.EncryptString(Password)
 
             ' Open connection.
             OpenConnection()
@@ -550,8 +555,8 @@ Public Class ClsRssFeed
             'Password
             myCommand.Parameters.Add(New OleDbParameter("Password", OleDbType.VarWChar))
             myCommand.Parameters("Password").Size = 100
-            If Password <> "" Then
-                myCommand.Parameters("Password").Value = Password
+            If EncryptedPassword <> "" Then
+                myCommand.Parameters("Password").Value = EncryptedPassword
             Else
                 myCommand.Parameters("Password").Value = DBNull.Value
             End If
@@ -683,10 +688,10 @@ Public Class ClsRssFeed
         DefaultRestore()
 
         Dim cr As New CommonLib.CryptoCore
-        ' As in Update, Password now holds the encrypted text, and only Fetch decrypts it again.
+        ' As in Update, only the Password parameter receives the encrypted text.
         ' ImportDataView relies on this step, so the values it copies in are treated as plain
         ' text.
-        Password = cr.EncryptString(Password)
+        Dim EncryptedPassword As String = cr.EncryptString(Password)
 
         ' Open connection.
         OpenConnection()
@@ -962,8 +967,8 @@ Public Class ClsRssFeed
         'Password
         myCommand.Parameters.Add(New OleDbParameter("Password", OleDbType.VarWChar))
         myCommand.Parameters("Password").Size = 100
-        If Password <> "" Then
-            myCommand.Parameters("Password").Value = Password
+        If EncryptedPassword <> "" Then
+            myCommand.Parameters("Password").Value = EncryptedPassword
         Else
             myCommand.Parameters("Password").Value = DBNull.Value
         End If
@@ -1810,7 +1815,7 @@ Public Class ClsRssFeed
 
             ' This statement has no criteria and no security clause, so every RssFeed row is
             ' removed, whoever the user is.
-            strSQL = "Delete * From RssFeed "
+            strSQL = "Delete From RssFeed "
 
             ' Create instance of Command Object
             Dim myCommand As OleDbCommand
@@ -1934,9 +1939,9 @@ Public Class ClsRssFeed
         If DvwRssFeed.Count = 0 Then
             ' Retorna un registro por defecte
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(CStr(DvwRssFeed(0).Item("RssFeedID"))))
+            FetchFirst = Fetch(New Guid(DvwRssFeed(0).Item("RssFeedID").ToString()))
         End If
 
     End Function
@@ -2625,11 +2630,12 @@ Public Class ClsRssFeed
             Dim strSQL As String
             Dim cmdDeleteAllSeats As OleDbCommand
 
-            strSQL = "UPDATE RssFeed SET GroupIdentifier = '' where GroupIdentifier = {guid {" & Uniqueidentifier.ToString & "}}"
+            strSQL = "UPDATE RssFeed SET GroupIdentifier = NULL where GroupIdentifier = {guid {" & Uniqueidentifier.ToString & "}}"
             ' Create instance of Command Object
             cmdDeleteAllSeats = New OleDbCommand(strSQL, SqlConnection)
             ' Run SQL statement.
             cmdDeleteAllSeats.ExecuteNonQuery()
+            SetGuidToNothing = True
 
         Catch SQLexc As OleDbException
             ErrorMessage = SQLexc.Message
