@@ -116,9 +116,10 @@ Try
         End If
     End If
 
-    Me.Closeconnection()
 Catch
     HasItems = False
+Finally
+    Me.Closeconnection()
 End Try
 End Function
 Dim _SqlSpecial As String = ""
@@ -133,11 +134,12 @@ Public Property SqlSpecial() As String
 End Property
 
 ''' <summary>
-''' Loads RssFeedItem rows into a DataView. There is no Try here, so query errors reach the caller.
+''' Loads RssFeedItem rows into a DataView. There is no Catch here, so query errors reach the caller.
 ''' </summary>
 Public Function GetListRssFeedItem(Optional ByVal Criteria As String = "") As DataView
 Dim SqlClause As String
 OpenConnection()
+Try
 Dim sqlCmd As New OleDb.OleDbCommand
 GetListRssFeedItem = Nothing
 
@@ -176,7 +178,9 @@ End If
 ' returned when the query yields no table.
 GlDataView = GetListRssFeedItem
 GetListRssFeedItem = GetListRssFeedItem
+Finally
 Closeconnection()
+End Try
 End Function
 
 ''' <summary>
@@ -747,8 +751,8 @@ Dim s As String
     sqlCmd.ExecuteNonQuery()
     
     AddNew = True
-    ' The new ID is read as the table's highest RssFeedItemID, so this assumes no other row was
-    ' inserted in between. If the lookup fails, GetNewId returns 0 and AddNew still reports True.
+    ' The new ID is the identity this connection's insert created. If the lookup fails, GetNewId
+    ' returns 0 and AddNew still reports True.
     RssFeedItemID = GetNewId()
   Catch SqlException As OleDb.OleDbException
     s = SqlException.Message
@@ -1384,7 +1388,7 @@ Dim sqlCmd As OleDb.OleDbCommand
     OpenConnection()
     
     ' Removes every row of the table, across all roots.
-    SqlDelete = "Delete * From RssFeedItem " 
+    SqlDelete = "Delete From RssFeedItem " 
 
     
     Dim sqlDeleteString As String = SqlDelete
@@ -1437,8 +1441,8 @@ sqlCmd.Parameters("RssFeedItemID").Value = Me.RssFeedItemID
 End Function
 
 ''' <summary>
-''' Max always returns one row. On an empty table that value is DBNull, CInt then throws, and the
-''' bare Catch leaves the result at 0.
+''' Reads the identity the last insert on this connection created. Without one the value is
+''' DBNull, CInt then throws, and the bare Catch leaves the result at 0.
 ''' </summary>
 Private Function GetNewId() As Long
 	Try
@@ -1447,7 +1451,7 @@ Private Function GetNewId() As Long
         sqlCmd.Connection = SqlConnection
 		sqlCmd.CommandType = CommandType.Text
         Dim SqlClause As String
-        SqlClause = "Select Max(RssFeedItemID) as MaxID From RssFeedItem"
+        SqlClause = "Select @@IDENTITY as MaxID"
         sqlCmd = New OleDb.OleDbCommand(SqlClause, SqlConnection)
         Dim Cmd As OleDb.OleDbDataAdapter
         Cmd = New OleDb.OleDbDataAdapter(sqlCmd)
@@ -1475,9 +1479,9 @@ If Me.DvwRssFeedItem.Count = 0 Then
     GetDefaulValues()
     ' For an empty list, GetDefaulValues resets only Sequence, FontSizeText, ItemBorder and
     ' ItemVisible. Every other field keeps what the object held before AddNew.
-    AddNew()
+    FetchFirst = AddNew()
 Else
-    Fetch(CInt(Me.DvwRssFeedItem(0)("RssFeedItemID")))
+    FetchFirst = Fetch(CInt(Me.DvwRssFeedItem(0)("RssFeedItemID")))
 End If
 End Function
 
