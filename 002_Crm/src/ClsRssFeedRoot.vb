@@ -104,9 +104,10 @@ Public Class ClsRssFeedRoot
                 End If
 
             End If
-            Closeconnection()
         Catch
             HasItems = False
+        Finally
+            Closeconnection()
         End Try
 
     End Function
@@ -154,7 +155,12 @@ Public Class ClsRssFeedRoot
         End If
         Da = New OleDbDataAdapter(Cmd)
         Ds = New DataSet()
-        Da.Fill(Ds)
+        Try
+            Da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
@@ -1248,7 +1254,7 @@ Public Class ClsRssFeedRoot
             OpenConnection()
             Dim Cmd As OleDbCommand
             Dim SQLstring As String
-            SQLstring = "Delete * From RssFeedRoot "
+            SQLstring = "Delete From RssFeedRoot "
             Cmd = New OleDbCommand(SQLstring, SqlConnection)
             Cmd.ExecuteNonQuery()
             DeleteAll = True
@@ -1294,7 +1300,7 @@ Public Class ClsRssFeedRoot
             Cmd.Connection = SqlConnection
             Cmd.CommandType = CommandType.Text
             Dim Sql As String
-            Sql = "Select Max(RssFeedRootID) as MaxID From RssFeedRoot"
+            Sql = "Select @@IDENTITY as MaxID"
             Cmd = New OleDbCommand(Sql, SqlConnection)
             Dim Da As New OleDbDataAdapter(Cmd)
             Dim Ds As New DataSet()
@@ -1318,10 +1324,10 @@ Public Class ClsRssFeedRoot
     Function FetchFirst() As Boolean
         If DvwRssFeedRoot.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' CInt limits the id to the Int32 range.
-            Fetch(CInt(DvwRssFeedRoot(0).Item("RssFeedRootID")))
+            FetchFirst = Fetch(CInt(DvwRssFeedRoot(0).Item("RssFeedRootID")))
         End If
     End Function
     ''' <summary>
@@ -1419,8 +1425,9 @@ Public Class ClsRssFeedRoot
     Function ImportDataView(ByVal Dvw As DataView)
         NoNewGuid = True
         For L = 0 To Dvw.Count - 1
-            ' A row is only added when Fetch of the current RssFeedRootID finds no record. Fetch
-            ' also clears all fields, so no value carries over from the previous row.
+            ' The id is reset first, so the record added for the previous row is not found again.
+            ' Fetch also clears all fields, so no value carries over from the previous row.
+            RssFeedRootID = 0
             If Fetch(RssFeedRootID) = False Then
                 If FieldExist("RssFeedRootID", Dvw) Then
                     If IsDBNull(Dvw.Item(L).Item("RssFeedRootID")) = False Then
