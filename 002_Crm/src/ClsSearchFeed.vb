@@ -65,6 +65,7 @@ Public Class ClsSearchFeed
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             HasItems = False
         End Try
     End Function
@@ -108,7 +109,12 @@ Public Class ClsSearchFeed
 
         da = New OleDbDataAdapter(cmd)
         ds = New DataSet
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If
@@ -445,7 +451,7 @@ Public Class ClsSearchFeed
             OpenConnection()
             Dim strSql As String, myCommand As System.Data.OleDb.OleDbCommand
             ' This removes every row in the table.
-            strSql = "Delete * From SearchFeed "
+            strSql = "Delete From SearchFeed "
             myCommand = New OleDbCommand(strSql, SqlConnection)
             myCommand.ExecuteNonQuery()
             DeleteAll = True
@@ -501,15 +507,16 @@ Public Class ClsSearchFeed
     End Function
     Public Function FetchFirst() As Boolean
         ' An empty table gets one new record with default values, and nothing is fetched. The
-        ' Function then returns its default value, False.
+        ' Function then returns whether that insert succeeded.
         If DvwSearchFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
+            ResetList()
             Exit Function
         End If
         ' This loads the first row of the cached list, whose order is whatever the list query
         ' returned.
-        Me.Fetch(New Guid(CStr(DvwSearchFeed(0)("SearchFeedID"))))
+        Return Me.Fetch(New Guid(DvwSearchFeed(0)("SearchFeedID").ToString()))
     End Function
     Public Sub GetDefaulValues()
     End Sub
@@ -548,14 +555,14 @@ Public Class ClsSearchFeed
     Public Function ImportDataView(ByVal Dvw As DataView)
         NoNewGuid = True
         For i As Integer = 0 To Dvw.Count - 1
-            SearchFeedID = New Guid(CStr(Dvw(i)("SearchFeedID")))
+            SearchFeedID = New Guid(Dvw(i)("SearchFeedID").ToString())
             ' Fetch also clears the fields. A column that is absent or NULL in Dvw therefore ends
             ' up blank instead of keeping the previous row's value.
             If Me.Fetch(SearchFeedID) Then
             Else
                 If FieldExist("SearchFeedID", Dvw) Then
                     If Not IsDBNull(Dvw(i)("SearchFeedID")) Then
-                        SearchFeedID = New Guid(CStr(Dvw(i)("SearchFeedID")))
+                        SearchFeedID = New Guid(Dvw(i)("SearchFeedID").ToString())
                     End If
                 End If
                 If FieldExist("NameSearch", Dvw) Then
