@@ -109,6 +109,7 @@ Public Class ClsTranslations
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -161,7 +162,12 @@ Public Class ClsTranslations
 
         Dim MyDa As New OleDbDataAdapter(Command)
         Dim ds As DataSet = New DataSet
-        MyDa.Fill(ds)
+        Try
+            MyDa.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
 
             dvw = ds.Tables(0).DefaultView
@@ -1259,7 +1265,7 @@ Public Class ClsTranslations
             Dim SqlString As String
             Dim Command As OleDbCommand
             'Delete query 
-            SqlString = "Delete * From Translations "
+            SqlString = "Delete From Translations "
 
             'set the delete query
             Command = New OleDbCommand(SqlString, SqlConnection)
@@ -1362,17 +1368,17 @@ Public Class ClsTranslations
     ''' <summary>
     ''' If the cached list is empty, this inserts a row from the current property values after
     ''' GetDefaulValues. Otherwise it loads the first row of the cached view, which may be older
-    ''' than the table. The return value is not assigned in either branch, so callers get False; the
-    ''' outcome is in TranslationsID and ErrorMessage.
+    ''' than the table. It returns whether the insert or the load succeeded; the outcome is also in
+    ''' TranslationsID and ErrorMessage.
     ''' </summary>
     Public Function FetchFirst() As Boolean
         If (DvwTranslations.Count = 0) Then
             'There is no data into the table so lets Set the Defaul Values
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             'Fetch the first row in the table
-            Fetch(New Guid(CStr(DvwTranslations.Item(0)("TranslationsID"))))
+            FetchFirst = Fetch(New Guid(Convert.ToString(DvwTranslations.Item(0)("TranslationsID"))))
         End If
     End Function
 
