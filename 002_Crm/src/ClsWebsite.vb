@@ -72,9 +72,10 @@ Public Class ClsWebsite
                     Return False
                 End If
             End If
-            Closeconnection()
         Catch
             Return False
+        Finally
+            Closeconnection()
         End Try
 	End Function
     Private _SqlSpecial As String = ""
@@ -126,7 +127,12 @@ Public Class ClsWebsite
 		
 		Dim myAdapter As New OleDb.OleDbDataAdapter(SqlCommand)
 		Dim myData As New DataSet
-		myAdapter.Fill(myData)
+		Try
+			myAdapter.Fill(myData)
+		Catch
+			Closeconnection()
+			Throw
+		End Try
 		If myData.Tables.Count > 0 Then
 			myView = myData.Tables(0).DefaultView
 		End If
@@ -770,8 +776,9 @@ Public Class ClsWebsite
             Dim Message As String = SqlException.Message
             ErrorMessage = SqlException.Message
             Return False
+        Finally
+            Closeconnection()
         End Try
-        Closeconnection()
     End Function
     Public Sub DefaultRestore()
     End Sub
@@ -1074,7 +1081,7 @@ Public Class ClsWebsite
         Try
             OpenConnection()
             Dim commandText As String
-            commandText = "Delete * From Website "
+            commandText = "Delete From Website "
             Dim SqlCommand As New OleDbCommand(commandText, SqlConnection)
 
             SqlCommand.ExecuteNonQuery()
@@ -1155,11 +1162,11 @@ Public Class ClsWebsite
         ' ResetList is called.
         If DvwWebsite.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
             ' The key is taken from the view as text and parsed back into a Guid before the
             ' lookup.
-            Fetch(New Guid(CStr(DvwWebsite(0)("WebsiteID"))))
+            Return Fetch(New Guid(DvwWebsite(0)("WebsiteID").ToString()))
 		End If
     End Function
     Public Sub GetDefaulValues()
