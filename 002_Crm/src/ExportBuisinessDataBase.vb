@@ -140,6 +140,7 @@ Public Class ExportBuisinessDataBase
                 ' re-parented to it, since it can differ from the source key.
                 RssFeedRootID = tbl0.RssFeedRootID
                 Dim result0 As DataView
+                tblSub.ConnectionStringDatabase = connectionfrom
                 result0 = tblSub.GetListRssFeedItem(" RssFeedRootID = " & LstRssFeedRoot(i).ToString)
                 For j As Integer = 0 To result0.Count - 1
                     If tblSub.Fetch(CType(result0(j)("RssFeedItemID"), Long)) Then
@@ -173,11 +174,12 @@ Public Class ExportBuisinessDataBase
             End If
         Next
 
-        ' Errors from link rows and linked records stop this loop without reaching the caller;
-        ' errors while copying the collections above do reach it.
+        ' Errors from link rows and linked records stop this loop and reach the caller, as
+        ' errors while copying the collections above do.
         Try
             For lincount As Integer = 0 To LstMultipleLink.Count - 1
                 Dim tlink As New ClsMultipleLink_To_Link
+                tlink.ConnectionStringDatabase = connectionfrom
                 Dim result As DataView = tlink.GetListMultipleLink_To_Link("MultipleLinkID = '" & LstMultipleLink(lincount).ToString & "'")
                 Dim linked As Guid
                 Dim idlink As Guid
@@ -203,7 +205,7 @@ Public Class ExportBuisinessDataBase
                 Next
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
