@@ -18,7 +18,7 @@ Public Class ButtonA
     End Property
     Public Property TextButton() As String
         Get
-            Return (MyButton.Content.ToString)
+            Return (txtButon.Text)
         End Get
         Set(ByVal value As String)
             txtButon.Text = value
