@@ -50,11 +50,11 @@ Public Class msgboxxaml
     End Sub
     Sub HideWindowOK()
         Me.Tag = "OK"
-        Hide()
+        Close()
     End Sub
     Sub HideWindowCancel()
         Me.Tag = "CANCEL"
-        Hide()
+        Close()
     End Sub
     ''' <summary>
     ''' These keys work in every style, so Escape returns "CANCEL" even when no Cancel button is
