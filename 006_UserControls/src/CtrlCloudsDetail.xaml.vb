@@ -127,6 +127,7 @@ Partial Public Class CtrlCloudsDetail
     Sub ShowForUpdate(ByVal CloudID As Guid)
 
         Me.status = Mode.Update
+        MultipeAdd = False
 
         ' Kept so that save can fetch this record again before writing.
         _CloudID = CloudID
@@ -316,6 +317,7 @@ Partial Public Class CtrlCloudsDetail
     Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOK.Click
 
         If Not Me.save() Then Exit Sub
+        MultipeAdd = False
 
         RaiseEvent HideScreenOk(Me.Clouds.CloudID)
 
@@ -324,14 +326,14 @@ Partial Public Class CtrlCloudsDetail
 
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
 
-        ' MultipeAdd is only set by BtnNew, and nothing here resets it. Once one record has been
-        ' saved this way, every later cancel reports OK.
+        ' MultipeAdd is only set by BtnNew, and is reset when the screen closes.
         If Not Me.MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
             ' After "save and add new", at least one record has already been written, so
             ' cancelling still reports OK to the host.
-            RaiseEvent HideScreenOk(Me.Clouds.CloudID)
+            MultipeAdd = False
+            RaiseEvent HideScreenOk(Me._CloudID)
         End If
 
     End Sub
@@ -374,6 +376,12 @@ Partial Public Class CtrlCloudsDetail
             Me.TxtUrl.Tag = "2"
             CheckInput = False
         End If
+        Dim WidthTabValue As Long
+        If Me.TxtWidthTab.Text <> "" AndAlso Not Long.TryParse(Me.TxtWidthTab.Text, WidthTabValue) Then
+            ErrorMessage += "Width tab must be a whole number. " & ss
+            Me.TxtWidthTab.Focus()
+            CheckInput = False
+        End If
         ' ErrorMessage is never initialised. VB treats Nothing as "" both in += and in this
         ' comparison, so no message box appears when every check passes.
         If ErrorMessage <> "" Then
@@ -403,6 +411,7 @@ Partial Public Class CtrlCloudsDetail
         ' If saving fails, the current entry stays on screen for correction.
         If Not Save() Then Exit Sub
         MultipeAdd = True
+        _CloudID = Me.Clouds.CloudID
         ShowForAddNew()
     End Sub
 
@@ -501,7 +510,7 @@ Partial Public Class CtrlCloudsDetail
 
             Dim Old As New ScrGroupsGrid2
 
-            Dim ID As Guid
+            Dim ID As Guid = Me.Clouds.GroupID
             If Me.CmbGroupID.SelectedValue <> "" Then
                 ID = New Guid(Me.CmbGroupID.SelectedValue)
             End If
@@ -512,8 +521,8 @@ Partial Public Class CtrlCloudsDetail
 
             Dim Groups1 As New Crm.ClsGroups
             ' The group list is rebuilt after the dialog closes so that new groups appear. The
-            ' selection goes back to the record's GroupID, not to the value picked on screen.
-            Me.CmbGroupID.Init(Groups1.DvwGroups, "GroupName", "GroupID", Me.Clouds.GroupID)
+            ' selection keeps the value picked on screen, or the record's GroupID if none was picked.
+            Me.CmbGroupID.Init(Groups1.DvwGroups, "GroupName", "GroupID", ID)
         Else
             clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
