@@ -270,7 +270,7 @@ Partial Public Class CtrlRssFeedDetail
 		If Not MultipeAdd Then
 			RaiseEvent HideScreenCancel()
 		Else
-			RaiseEvent HideScreenOk(RssFeed.RssFeedID)
+			RaiseEvent HideScreenOk(LastSavedRssFeedID)
 		End If
 
 	End Sub
@@ -304,6 +304,12 @@ Partial Public Class CtrlRssFeedDetail
 			Result = False
 		End If
 
+		If TxtFontSize.Text <> "" AndAlso Not IsNumeric(TxtFontSize.Text) Then
+			Returnvalue += "Font size must be a number. " & CarriageReturn
+			TxtFontSize.Focus()
+			Result = False
+		End If
+
 		If Returnvalue <> "" Then
 			' The message box appears only with sound off; the text is handed to the speaker
 			' in both cases.
@@ -320,11 +326,14 @@ Partial Public Class CtrlRssFeedDetail
 
 	Private Property MultipeAdd() As Boolean
 
+	Private LastSavedRssFeedID As Guid
+
 	Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
 		If Not save() Then Return
 		' Set only after a successful save, so Cancel reports OK only when something was
 		' stored.
 		MultipeAdd = True
+		LastSavedRssFeedID = RssFeed.RssFeedID
 		ShowForAddNew()
 	End Sub
 
@@ -458,13 +467,14 @@ Partial Public Class CtrlRssFeedDetail
 		If user.Administrator Then						'you need administrator rights
 			Dim Dialog As New ScrGroupsGrid2
 			Dim clsGroups As ClsGroups
-			If CmbGroupID.SelectedValue <> "" Then Dim GroupID As Guid = New Guid(CmbGroupID.SelectedValue)
+			Dim GroupID As Guid = RssFeed.GroupID
+			If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
 			Dialog.Owner = Window.GetWindow(Me)
 			Dialog.ShowDialog()
 			' The groups are loaded again so categories added or changed in the dialog appear;
-			' the selection is set back to RssFeed.GroupID.
+			' the selection made before the dialog opened is kept.
 			clsGroups = New ClsGroups
-			CmbGroupID.Init(clsGroups.DvwGroups, "GroupName", "GroupID", RssFeed.GroupID)
+			CmbGroupID.Init(clsGroups.DvwGroups, "GroupName", "GroupID", GroupID)
 		Else
 			NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
 		End If
