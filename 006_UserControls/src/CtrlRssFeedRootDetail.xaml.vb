@@ -243,7 +243,7 @@ Public Class CtrlRssFeedRootDetail
         RssFeedRoot.Encoding = TxtEncoding.SelectedValue  'get the text of the Encoding
         RssFeedRoot.MergeFeed = TxtMergeFeed.Text  'get the text of the MergeFeed
         ' An empty box is turned into "0", and the box shows it, because CLng("") would throw.
-        ' Text that is not numeric still throws on the next line.
+        ' Text that is not numeric is rejected earlier by CheckInput.
         If TxtMergeSequence.Text = "" Then
             TxtMergeSequence.Text = "0"
         End If
@@ -303,6 +303,17 @@ Public Class CtrlRssFeedRootDetail
             Txttitle.Tag = "1"
             Txttitle.Tag = "2"
             CheckInput = False
+        End If
+        If TxtMergeSequence.Text <> "" Then
+            Try
+                Dim MergeSequence As Long = CLng(TxtMergeSequence.Text)
+            Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Message = Message + "Merge sequence must be a whole number. " + EndLine
+                If CheckInput = True Then
+                    TxtMergeSequence.Focus()
+                End If
+                CheckInput = False
+            End Try
         End If
         If Message <> "" Then
             If options.Sound = False Then
