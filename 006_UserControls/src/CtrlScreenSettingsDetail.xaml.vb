@@ -9,10 +9,21 @@ Public Class CtrlScreenSettingsDetail
     Public Event okClick()
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOK.Click
         ' Save runs first so okClick listeners see the new options.
-        Save()
+        Try
+            Save()
+        Catch ex As InvalidCastException
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        Catch ex As OverflowException
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
         RaiseEvent okClick()
     End Sub
     Public Sub Save()
+        Dim maxOpen As Long = CLng(TxtRssfeedMaxopen.Text)
+        Dim refreshSeconds As Long = CLng(TxtRssFeedRefreshSeconds.Text)
+        Dim maxDescription As Long = CLng(TxtRssMaxDescription.Text)
         options.HidePanels = ChkHidePanels.IsChecked
         options.PreOpen = ChkPreOpen.IsChecked
         options.RssAlwaysOpen = ChkRssAlwaysOpen.IsChecked
@@ -31,13 +42,13 @@ Public Class CtrlScreenSettingsDetail
 
         options.MapDocuments = TxtMapDocuments.Text
         options.HideButtonOtherBrowser = ChkHideButtonOtherBrowser.IsChecked
-        ' CLng throws on empty or non-numeric text; the options assigned above are already written
-        ' when that happens.
-        options.RssfeedMaxopen = CLng(TxtRssfeedMaxopen.Text)
-        options.RssFeedRefreshSeconds = CLng(TxtRssFeedRefreshSeconds.Text)
+        ' CLng throws on empty or non-numeric text; the numbers are converted at the start so
+        ' no option is written when that happens.
+        options.RssfeedMaxopen = maxOpen
+        options.RssFeedRefreshSeconds = refreshSeconds
 
         options.ConnectionDatabase = TxtConnectionDatabase.Text
-        options.RssMaxDescription = CLng(TxtRssMaxDescription.Text)
+        options.RssMaxDescription = maxDescription
         options.RssBrowser = ChkRssBrowser.IsChecked
         ' Compared with the value captured in Load. The flag is only ever set to True here, never
         ' reset.
