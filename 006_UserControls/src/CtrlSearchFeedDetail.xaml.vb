@@ -136,18 +136,19 @@ Partial Public Class CtrlSearchFeedDetail
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOK.Click
         ' On a failed save the screen stays open and no event is raised.
         If Not save() Then Exit Sub
+        MultipeAdd = False
         RaiseEvent HideScreenOk(SearchFeed.SearchFeedID)
 
     End Sub
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         ' After any successful New click, Cancel raises HideScreenOk instead of HideScreenCancel,
-        ' because feeds were already saved; the ID sent is whatever SearchFeed holds after the
-        ' last ShowForAddNew.
+        ' because feeds were already saved; the ID sent is that of the last feed saved by New.
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
 
         Else
-            RaiseEvent HideScreenOk(SearchFeed.SearchFeedID)
+            MultipeAdd = False
+            RaiseEvent HideScreenOk(_LastSavedID)
 
         End If
 
@@ -172,10 +173,12 @@ Partial Public Class CtrlSearchFeedDetail
     End Function
 
     Private Property MultipeAdd() As Boolean
+    Private _LastSavedID As Guid
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
-        ' Set only after a successful save; nothing here sets it back to False.
+        ' Set only after a successful save; OK and Cancel set it back to False.
         MultipeAdd = True
+        _LastSavedID = SearchFeed.SearchFeedID
         ShowForAddNew()
     End Sub
     Private Sub TxtNameSearch_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtNameSearch.GotFocus
