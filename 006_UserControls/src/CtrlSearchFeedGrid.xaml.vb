@@ -575,8 +575,11 @@ Partial Public Class GridSearchFeed
         Mouse.OverrideCursor = Cursors.Wait
         ' Only the single record in SelectValue is exported. The database export uses every
         ' selected row.
-        exp.ExportSearchFeed(SelectedGuid, True)
-        Mouse.OverrideCursor = Nothing
+        Try
+            exp.ExportSearchFeed(SelectedGuid, True)
+        Finally
+            Mouse.OverrideCursor = Nothing
+        End Try
 
     End Sub
     Private Sub BtnExportDatabase_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnExportDatabase.Click
@@ -607,8 +610,11 @@ Partial Public Class GridSearchFeed
             Next
 
             Dim exp As New Crm.ExportBuisinessDataBase
-            exp.ExportSearchFeed(lg, Crm.ClsGlobal.ToConnectionstring(options.Database), st)
-            Mouse.OverrideCursor = Nothing
+            Try
+                exp.ExportSearchFeed(lg, Crm.ClsGlobal.ToConnectionstring(options.Database), st)
+            Finally
+                Mouse.OverrideCursor = Nothing
+            End Try
         End If
     End Sub
     Public Sub HideButton()
