@@ -76,6 +76,7 @@ Partial Public Class CtrlTranslationsDetail
         ''' </summary>
         Public Sub ShowForAddNew()
             status = Mode.Addnew
+            MultipeAdd = False
             Translations.Clear()
             Correction()
             PutInformationOnTheSreen()
@@ -87,6 +88,7 @@ Partial Public Class CtrlTranslationsDetail
         ''' </summary>
         Public Sub ShowForUpdate(TranslationsID As Guid)
             status = Mode.Update
+            MultipeAdd = False
             _TranslationsID = TranslationsID
             Translations.Fetch(TranslationsID)
             txtTitleForm.Text = "Update " & WordObject & " " & Translations.Name
@@ -220,8 +222,8 @@ Partial Public Class CtrlTranslationsDetail
             ' The current record must save before the form is cleared for the next one. If the
             ' save fails, the entered values stay on screen.
             If Not save() Then Exit Sub
-            MultipeAdd = True
             ShowForAddNew()
+            MultipeAdd = True
         End Sub
 
         Private Sub TxtName_GotFocus(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles TxtName.GotFocus
