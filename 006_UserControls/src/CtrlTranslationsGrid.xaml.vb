@@ -157,6 +157,7 @@ Public Class GridTranslations
     End Sub
     Public Sub statusSearchButton()
         Dim objQuery As QueryItem = CType(CmbQueries.SelectedItem, QueryItem)
+        If objQuery Is Nothing Then Exit Sub
         ColActionFields.statusSearchButton(objQuery.Editable)
     End Sub
     Public Property DvwTranslations() As DataView
@@ -706,9 +707,11 @@ Public Class GridTranslations
 
         Mouse.OverrideCursor = Cursors.Wait
 
-        objExport.ExportTranslations(valSelectedValue, True)
-
-        Mouse.OverrideCursor = Nothing
+        Try
+            objExport.ExportTranslations(valSelectedValue, True)
+        Finally
+            Mouse.OverrideCursor = Nothing
+        End Try
 
     End Sub
     Private Sub BtnExportDatabase_Click(sender As Object, e As RoutedEventArgs) Handles BtnExportDatabase.Click
@@ -731,9 +734,11 @@ Public Class GridTranslations
             Next
             Dim objExport As New Crm.ExportBuisinessDataBase
             ' The source is the database in options, and the target is the connection just chosen.
-            objExport.ExportTranslations(listID, Crm.ClsGlobal.ToConnectionstring(options.Database), strConnectionstring)
-
-            Mouse.OverrideCursor = Nothing
+            Try
+                objExport.ExportTranslations(listID, Crm.ClsGlobal.ToConnectionstring(options.Database), strConnectionstring)
+            Finally
+                Mouse.OverrideCursor = Nothing
+            End Try
         End If
 
     End Sub
