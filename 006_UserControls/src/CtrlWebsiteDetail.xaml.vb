@@ -265,6 +265,7 @@ Partial Public Class CtrlWebsiteDetail
     Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnOK.Click
         ' The screen closes only when save reports True.
         If save() = False Then Exit Sub
+        MultipeAdd = False
         RaiseEvent HideScreenOk(Website.WebsiteID)
     End Sub
 
@@ -275,7 +276,8 @@ Partial Public Class CtrlWebsiteDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Website.WebsiteID)
+            MultipeAdd = False
+            RaiseEvent HideScreenOk(LastSavedWebsiteID)
         End If
 
     End Sub
@@ -360,6 +362,7 @@ Partial Public Class CtrlWebsiteDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedWebsiteID As Guid
 
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
@@ -367,6 +370,7 @@ Partial Public Class CtrlWebsiteDetail
         ' and marks that a record was added.
         If save() = False Then Exit Sub
 
+        LastSavedWebsiteID = Website.WebsiteID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -487,14 +491,14 @@ Partial Public Class CtrlWebsiteDetail
         ' Only administrators may open the groups grid.
         If user.Administrator = True Then
             Dim scrGroupsGrid As New ScrGroupsGrid2
-            Dim GroupsID As Guid
+            Dim GroupsID As Guid = Website.GroupID
             If CmbGroupID.SelectedValue <> "" Then GroupsID = New Guid(CmbGroupID.SelectedValue)
             scrGroupsGrid.Owner = Window.GetWindow(Me)
             scrGroupsGrid.ShowDialog()
             Dim Groups As New Crm.ClsGroups
-            ' The list is reloaded after the dialog so new groups show up; it selects the record's
-            ' GroupID, not the entry picked on screen.
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupId", Website.GroupID)
+            ' The list is reloaded after the dialog so new groups show up; it selects the entry
+            ' picked on screen, or the record's GroupID when none was picked.
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupId", GroupsID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
