@@ -96,8 +96,8 @@ Partial Public Class GridWindowsProgram
         Me.DvwWindowsProgram.Sort = SortBy & " " & sortdirection
 
         ' Moving swaps Sequence values of neighbours in the view, so it is switched off while the
-        ' list is sorted by any other field. BindData resets CurrentSortField but does not set
-        ' IsEnabled back.
+        ' list is sorted by any other field. BindData resets CurrentSortField and sets IsEnabled
+        ' back.
         Me.BtnUp.IsEnabled = False
         Me.BtnDown.IsEnabled = False
         Me.BtnDown.Opacity = 0.5
@@ -210,6 +210,8 @@ Partial Public Class GridWindowsProgram
     End Property
     Function BindData() As Boolean
         CurrentSortField = "Sequence"
+        Me.BtnUp.IsEnabled = True
+        Me.BtnDown.IsEnabled = True
         WindowsProgram.DvwWindowsProgram.Sort = "Sequence"
         DvwWindowsProgram = WindowsProgram.DvwWindowsProgram
     End Function
