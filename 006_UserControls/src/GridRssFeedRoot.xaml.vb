@@ -52,6 +52,9 @@ Partial Public Class GridRssFeedRoot
         ' This call is required by the designer.
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
+        statusButton()
 
 
     End Sub
@@ -206,6 +209,8 @@ Partial Public Class GridRssFeedRoot
         CurrentSortField = "Sequence"
         RssFeedRoot.DvwRssFeedRoot.Sort = "Sequence"
         DvwRssFeedRoot = RssFeedRoot.DvwRssFeedRoot
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
 
 
@@ -529,10 +534,10 @@ Partial Public Class GridRssFeedRoot
     Sub searchSQl()
 
         Try
-            ' A failing query is swallowed and the previous view stays bound.
+            ' A failing query is reported and the previous view stays bound.
             DvwRssFeedRoot = RssFeedRoot.GetListRssFeedRoot(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 
@@ -1082,10 +1087,11 @@ Partial Public Class GridRssFeedRoot
             AddHandler proxyObj.DownloadStringCompleted, AddressOf DownloadCompleteLocal
             ' DownloadStringAsync returns at once. Started from the UI thread, its completion is
             ' raised back on that thread, so DownloadCompleteLocal can rebind the list directly.
-            ' An invalid address throws in New Uri and is swallowed.
+            ' An invalid address throws in New Uri and is reported.
             proxyObj.DownloadStringAsync(New Uri(FileNameDownload))
 
         Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
 
     End Function
@@ -1095,7 +1101,7 @@ Partial Public Class GridRssFeedRoot
 
             Dim rs As New ClsRssFeedRoot
             ' e.Result throws when the download failed or was cancelled. The exception is
-            ' swallowed and nothing is imported.
+            ' reported and nothing is imported.
             Dim rss As New RsFeedreaderLight.ClsRssFeed(e.Result, RsFeedreaderLight.SourceXML.filestream)
             rs.title = rss.title
             rs.link = rss.link
@@ -1158,6 +1164,7 @@ Partial Public Class GridRssFeedRoot
             BindData()
 
         Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
 
     End Sub
