@@ -235,15 +235,21 @@ Public Class upload2
         Select Case TypeJob
             Case EnumTypeJob.WebsiteAndUpload
                 If Ftp.SendFile(False, False, True) = False Then
+                    Me.WaitingCtl.End()
+                    Exit Sub
                 End If
             Case EnumTypeJob.XmlfileAndUpload
 
                 If Ftp.SendFile(False, False, False) = False Then
+                    Me.WaitingCtl.End()
+                    Exit Sub
                 End If
 
 
             Case EnumTypeJob.AlbatrossServer
                 If Ftp.SendFile(True, True, False) = False Then
+                    Me.WaitingCtl.End()
+                    Exit Sub
                 End If
             Case Else
                 uploadok = True
@@ -376,9 +382,11 @@ Public Class upload2
         CloseForm()
     End Sub
     Public Sub CloseForm()
-        ' Closing also saves TypeJob. If OK was never pressed, it is still zero and reopens as
-        ' Website local.
-        generalsettingsSave()
+        ' Closing also saves TypeJob once it is set. If OK was never pressed, it is still zero and
+        ' the stored value is kept.
+        If TypeJob <> 0 Then
+            generalsettingsSave()
+        End If
         Me.Close()
     End Sub
 
