@@ -190,7 +190,7 @@ Public Class FeedList
                     End If
                 End If
                 '--------------------WIDTH--------------------
-                If LstWebCloud.Width = Double.NaN Then
+                If Double.IsNaN(LstWebCloud.Width) Then
                     FeedRoot.ColRssFeed.Item(i).ItemWidth = options.PanelWidth - 100
                 Else
                     If LstWebCloud.ActualWidth > 200 Then
@@ -507,7 +507,7 @@ Public Class FeedList
         If index1 > LstWebCloud.Items.Count - 1 Then
             Exit Sub
         End If
-        For i = 0 To FeedRoot.ColRssFeed.Count - 1
+        For i = index1 To FeedRoot.ColRssFeed.Count - 1
             If existinHistory(FeedRoot.ColRssFeed.Item(i).i_link) = False Then
                 navigating = True
                 LstWebCloud.SelectedIndex = i
