@@ -108,7 +108,7 @@ Partial Public Class CtrlBrowsersDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Browsers.BrowserID)
+            RaiseEvent HideScreenOk(LastSavedBrowserID)
         End If
     End Sub
 
@@ -136,9 +136,11 @@ Partial Public Class CtrlBrowsersDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedBrowserID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedBrowserID = Browsers.BrowserID
         MultipeAdd = True
         ShowForAddNew()
     End Sub

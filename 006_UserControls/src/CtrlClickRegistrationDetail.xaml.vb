@@ -149,7 +149,7 @@ Partial Public Class CtrlClickRegistrationDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(ClickRegistration.ClickRegestrationID)
+            RaiseEvent HideScreenOk(LastSavedClickRegestrationID)
         End If
     End Sub
 
@@ -172,6 +172,7 @@ Partial Public Class CtrlClickRegistrationDetail
         End If
     End Function
     Private _MultipeAdd As Boolean
+    Private LastSavedClickRegestrationID As Long
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -183,6 +184,7 @@ Partial Public Class CtrlClickRegistrationDetail
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If save() = False Then Exit Sub
+        LastSavedClickRegestrationID = ClickRegistration.ClickRegestrationID
         ' This flag is never reset in this class, so it stays True for the rest of the
         ' control's life.
         MultipeAdd = True

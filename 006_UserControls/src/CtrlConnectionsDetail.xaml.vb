@@ -112,7 +112,7 @@ Partial Public Class CtrlConnectionsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Connections.ConnectionID)
+            RaiseEvent HideScreenOk(LastSavedConnectionID)
         End If
     End Sub
 
@@ -141,9 +141,11 @@ Partial Public Class CtrlConnectionsDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedConnectionID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedConnectionID = Connections.ConnectionID
         MultipeAdd = True
         ShowForAddNew()
     End Sub

@@ -142,7 +142,7 @@ Partial Public Class CtrlFavoritesDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Favorites.FavoriteID)
+            RaiseEvent HideScreenOk(LastSavedFavoriteID)
         End If
     End Sub
 
@@ -177,9 +177,11 @@ Partial Public Class CtrlFavoritesDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedFavoriteID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedFavoriteID = Favorites.FavoriteID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -188,11 +190,13 @@ Partial Public Class CtrlFavoritesDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim Dialog As New ScrGroupsGrid2
+            Dim GroupID As Guid = Favorites.GroupID
+            If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
             Dialog.Owner = Window.GetWindow(Me)
             Dialog.ShowDialog()
-            ' Reloaded so that new groups appear; the selection goes back to the record's GroupID.
+            ' Reloaded so that new groups appear; the group picked on screen stays selected.
             Dim Groups As New Crm.ClsGroups
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", Favorites.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

@@ -128,7 +128,7 @@ Partial Public Class CtrlMapDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Map.MapID)
+            RaiseEvent HideScreenOk(LastSavedMapID)
         End If
     End Sub
 
@@ -156,9 +156,11 @@ Partial Public Class CtrlMapDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedMapID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedMapID = Map.MapID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -167,11 +169,13 @@ Partial Public Class CtrlMapDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim Dialog As New ScrGroupsGrid2
+            Dim GroupID As Guid = Map.GroupID
+            If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
             Dialog.Owner = Window.GetWindow(Me)
             Dialog.ShowDialog()
-            ' Reloaded so that new groups appear; the selection goes back to the record's GroupID.
+            ' Reloaded so that new groups appear; the group picked on screen stays selected.
             Dim Groups As New Crm.ClsGroups
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", Map.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

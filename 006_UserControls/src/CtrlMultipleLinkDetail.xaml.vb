@@ -130,7 +130,7 @@ Partial Public Class CtrlMultipleLinkDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(MultipleLink.MutipleLinkID)
+            RaiseEvent HideScreenOk(LastSavedMutipleLinkID)
         End If
     End Sub
 
@@ -160,9 +160,11 @@ Partial Public Class CtrlMultipleLinkDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedMutipleLinkID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedMutipleLinkID = MultipleLink.MutipleLinkID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -171,11 +173,13 @@ Partial Public Class CtrlMultipleLinkDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim Dialog As New ScrGroupsGrid2
+            Dim GroupID As Guid = MultipleLink.GroupID
+            If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
             Dialog.Owner = Window.GetWindow(Me)
             Dialog.ShowDialog()
-            ' Reloaded so that new groups appear; the selection goes back to the record's GroupID.
+            ' Reloaded so that new groups appear; the group picked on screen stays selected.
             Dim Groups As New Crm.ClsGroups
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", MultipleLink.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

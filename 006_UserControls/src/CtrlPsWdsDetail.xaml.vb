@@ -111,7 +111,7 @@ Partial Public Class CtrlPsWdsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(PsWds.PsWdID)
+            RaiseEvent HideScreenOk(LastSavedPsWdID)
         End If
     End Sub
 
@@ -134,9 +134,11 @@ Partial Public Class CtrlPsWdsDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedPsWdID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedPsWdID = PsWds.PsWdID
         MultipeAdd = True
         ShowForAddNew()
     End Sub

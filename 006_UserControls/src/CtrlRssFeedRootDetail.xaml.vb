@@ -278,11 +278,11 @@ Public Class CtrlRssFeedRootDetail
     'close the by cancel button and don't refresh the grid
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         ' After at least one record has been saved with New, Cancel still raises HideScreenOk so
-        ' the caller refreshes its grid. The ID sent is that of the object currently on screen.
+        ' the caller refreshes its grid. The ID sent is that of the last record saved with New.
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(RssFeedRoot.RssFeedRootID)
+            RaiseEvent HideScreenOk(LastSavedRssFeedRootID)
         End If
     End Sub
     'Check the correctness of the input
@@ -335,10 +335,12 @@ Public Class CtrlRssFeedRootDetail
         End Set
     End Property
     Private _MultipeAdd As Boolean
+    Private LastSavedRssFeedRootID As Long
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If save() = False Then
             Exit Sub
         End If
+        LastSavedRssFeedRootID = RssFeedRoot.RssFeedRootID
         ' The flag is set only after the save succeeds. A failed save leaves it unchanged.
         MultipeAdd = True
         ' Reopens the panel empty, with the defaults applied again, so the next record can be

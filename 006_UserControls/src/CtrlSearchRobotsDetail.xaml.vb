@@ -146,7 +146,7 @@ Partial Public Class CtrlSearchRobotsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(SearchRobots.SearchRobotsID)
+            RaiseEvent HideScreenOk(LastSavedSearchRobotsID)
         End If
     End Sub
 
@@ -174,9 +174,11 @@ Partial Public Class CtrlSearchRobotsDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedSearchRobotsID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedSearchRobotsID = SearchRobots.SearchRobotsID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -185,11 +187,13 @@ Partial Public Class CtrlSearchRobotsDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim Dialog As New ScrGroupsGrid2
+            Dim GroupID As Guid = SearchRobots.GroupID
+            If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
             Dialog.Owner = Window.GetWindow(Me)
             Dialog.ShowDialog()
-            ' Reloaded so that new groups appear; the selection goes back to the record's GroupID.
+            ' Reloaded so that new groups appear; the group picked on screen stays selected.
             Dim Groups As New Crm.ClsGroups
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", SearchRobots.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

@@ -176,7 +176,7 @@ Partial Public Class CtrlTranslationsDetail
             If Not MultipeAdd Then
                     RaiseEvent HideScreenCancel()
                 Else
-                    RaiseEvent HideScreenOk(Translations.TranslationsID)
+                    RaiseEvent HideScreenOk(LastSavedTranslationsID)
                 End If
         End Sub
         Public Function CheckInput() As Boolean
@@ -209,6 +209,7 @@ Partial Public Class CtrlTranslationsDetail
             End If
         End Function
         Private _MultipeAdd As Boolean
+        Private LastSavedTranslationsID As Guid
         Private Property MultipeAdd() As Boolean
             Get
                 Return _MultipeAdd
@@ -222,6 +223,7 @@ Partial Public Class CtrlTranslationsDetail
             ' The current record must save before the form is cleared for the next one. If the
             ' save fails, the entered values stay on screen.
             If Not save() Then Exit Sub
+            LastSavedTranslationsID = Translations.TranslationsID
             ShowForAddNew()
             MultipeAdd = True
         End Sub

@@ -107,14 +107,16 @@ Partial Public Class CtrlUserGroupsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(UserGroups.UserGroupID)
+            RaiseEvent HideScreenOk(LastSavedUserGroupID)
         End If
     End Sub
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedUserGroupID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedUserGroupID = UserGroups.UserGroupID
         MultipeAdd = True
         ShowForAddNew()
     End Sub

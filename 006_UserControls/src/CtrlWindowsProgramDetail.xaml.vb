@@ -131,7 +131,7 @@ Partial Public Class CtrlWindowsProgramDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(WindowsProgram.WindowProgramID)
+            RaiseEvent HideScreenOk(LastSavedWindowProgramID)
         End If
     End Sub
 
@@ -159,9 +159,11 @@ Partial Public Class CtrlWindowsProgramDetail
     End Function
 
     Private Property MultipeAdd As Boolean
+    Private LastSavedWindowProgramID As Guid
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        LastSavedWindowProgramID = WindowsProgram.WindowProgramID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -170,11 +172,13 @@ Partial Public Class CtrlWindowsProgramDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim Dialog As New ScrGroupsGrid2
+            Dim GroupID As Guid = WindowsProgram.GroupID
+            If CmbGroupID.SelectedValue <> "" Then GroupID = New Guid(CmbGroupID.SelectedValue)
             Dialog.Owner = Window.GetWindow(Me)
             Dialog.ShowDialog()
-            ' Reloaded so that new groups appear; the selection goes back to the record's GroupID.
+            ' Reloaded so that new groups appear; the group picked on screen stays selected.
             Dim Groups As New Crm.ClsGroups
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", WindowsProgram.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
