@@ -520,9 +520,10 @@ Partial Public Class GridClouds
 
     Public Sub searchSQl()
         Try
-            ' Any error keeps the previous view bound.
+            ' Any error is reported and keeps the previous view bound.
             DvwClouds = Clouds.GetListClouds(ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            NorviTia.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 

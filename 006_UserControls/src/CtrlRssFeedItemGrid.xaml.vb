@@ -511,9 +511,10 @@ Partial Public Class GridRssFeedItem
     End Sub
     Public Sub searchSQl()
         Try
-            ' If the query fails, the exception is swallowed and the previous view stays bound.
+            ' If the query fails, the error is reported and the previous view stays bound.
             DvwRssFeedItem = RssFeedItem.GetListRssFeedItem(ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
 
     End Sub

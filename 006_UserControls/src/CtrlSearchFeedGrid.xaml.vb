@@ -447,12 +447,12 @@ Partial Public Class GridSearchFeed
         searchSQl()
     End Sub
     Public Sub searchSQl()
-        ' If the query fails, the exception is swallowed and the current view stays bound.
+        ' If the query fails, the error is reported and the current view stays bound.
         Try
 
             DvwSearchFeed = SearchFeed.GetListSearchFeed(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            NorviTia.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
     Private Sub BtnSearch_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnSearch.Click

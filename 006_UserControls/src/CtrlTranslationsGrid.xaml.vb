@@ -475,11 +475,11 @@ Public Class GridTranslations
     Public Sub searchSQl()
         Try
 
-            ' If the query fails, the exception is swallowed and the list keeps its previous view.
+            ' If the query fails, the error is reported and the list keeps its previous view.
             DvwTranslations = Translations.GetListTranslations(ColActionFields.SQL)
 
-        Catch
-
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 

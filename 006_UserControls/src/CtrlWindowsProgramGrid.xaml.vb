@@ -529,7 +529,8 @@ Partial Public Class GridWindowsProgram
     Sub searchSQl()
         Try
             Me.DvwWindowsProgram = WindowsProgram.GetListWindowsProgram(ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
     Private Sub BtnSearch_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnSearch.Click

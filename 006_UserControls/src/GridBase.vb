@@ -291,12 +291,13 @@ Public MustInherit Class GridBase
 
     Public Sub searchSQl()
         Try
-            ' Any error keeps the previous rows.
+            ' Any error is reported and keeps the previous rows.
             Dim Dvw As DataView = GetList(ColActionFields.SQL)
             Dvw.RowFilter = Filter
             Dvw.Sort = NameField
             DvwItems = Dvw
-        Catch
+        Catch ex As Exception
+            NorviTia.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 

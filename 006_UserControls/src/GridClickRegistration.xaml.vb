@@ -542,11 +542,11 @@ Partial Public Class GridClickRegistration
     Public Sub searchSQl()
 
         Try
-            ' If the query fails, the current view stays as it is.
+            ' If the query fails, the error is reported and the current view stays as it is.
             DvwClickRegistration = ClickRegistration.GetListClickRegistration(ColActionFields.SQL)
 
-        Catch
-
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 

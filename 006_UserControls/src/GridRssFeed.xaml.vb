@@ -555,6 +555,7 @@ Partial Public Class GridRssFeed
             ' keeps its previous rows.
             DvwRssFeed = RssFeed.GetListRssFeed(ColActionFields.SQL)
         Catch ex As Exception
+            NorviTia.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
 
     End Sub

@@ -519,10 +519,10 @@ Partial Public Class GridWebsite
     End Sub
     Public Sub searchSQl()
         Try
-            ' Any exception is ignored, so the previous view stays bound.
+            ' Any exception is reported, and the previous view stays bound.
             DvwWebsite = Website.GetListWebsite(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 
