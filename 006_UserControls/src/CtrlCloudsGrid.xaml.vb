@@ -205,6 +205,8 @@ Partial Public Class GridClouds
         ' CurrentSortField is reset to Sequence here, but CurrentSortDirection is kept. A later
         ' click on the Sequence header toggles from the last direction used.
         CurrentSortField = "Sequence"
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
         Clouds.DvwClouds.Sort = "Sequence"
         DvwClouds = Clouds.DvwClouds
     End Function

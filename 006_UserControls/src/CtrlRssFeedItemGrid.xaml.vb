@@ -229,6 +229,8 @@ Partial Public Class GridRssFeedItem
     Public Function BindData() As Boolean
 
         CurrentSortField = "Sequence"
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
         ' Sorting by Sequence here also resets the header toggle, because CurrentSortField is set
         ' back to Sequence.
         RssFeedItem.DvwRssFeedItem.Sort = "Sequence"

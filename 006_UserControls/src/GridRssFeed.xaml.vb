@@ -272,6 +272,8 @@ Partial Public Class GridRssFeed
     ''' </summary>
     Public Function BindData() As Boolean
         CurrentSortField = "Sequence"
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
         RssFeed.DvwRssFeed.Sort = "Sequence"
         DvwRssFeed = RssFeed.DvwRssFeed
     End Function
