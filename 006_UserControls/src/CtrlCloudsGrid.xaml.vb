@@ -889,8 +889,11 @@ Partial Public Class GridClouds
         Mouse.OverrideCursor = Cursors.Wait
 
         ' Exports only the record in SelectValue, even when several rows are selected.
-        Exp.ExportClouds(ID, True)
-        Mouse.OverrideCursor = Nothing
+        Try
+            Exp.ExportClouds(ID, True)
+        Finally
+            Mouse.OverrideCursor = Nothing
+        End Try
 
     End Sub
     Private Sub BtnExportDatabase_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnExportDatabase.Click
@@ -918,8 +921,11 @@ Partial Public Class GridClouds
             Next
             Exp = New Crm.ExportBuisinessDataBase
 
-            Exp.ExportClouds(Lst, Crm.ClsGlobal.ToConnectionstring(options.Database), ConnString)
-            Mouse.OverrideCursor = Nothing
+            Try
+                Exp.ExportClouds(Lst, Crm.ClsGlobal.ToConnectionstring(options.Database), ConnString)
+            Finally
+                Mouse.OverrideCursor = Nothing
+            End Try
         End If
 
 

@@ -831,8 +831,11 @@ Partial Public Class GridWindowsProgram
         Dim WindowProgramID As Guid = SelectValue
         Dim export As Crm.ExportBuisiness = New Crm.ExportBuisiness
         System.Windows.Input.Mouse.OverrideCursor = System.Windows.Input.Cursors.Wait
-        export.ExportWindowsProgram(WindowProgramID, True)
-        System.Windows.Input.Mouse.OverrideCursor = Nothing
+        Try
+            export.ExportWindowsProgram(WindowProgramID, True)
+        Finally
+            System.Windows.Input.Mouse.OverrideCursor = Nothing
+        End Try
     End Sub
     ''' <summary>
     ''' Exports every selected row from options.Database to the database that was picked. The local
@@ -858,8 +861,11 @@ Partial Public Class GridWindowsProgram
                 End If
             Next
             Dim export As Crm.ExportBuisinessDataBase = New Crm.ExportBuisinessDataBase
-            export.ExportWindowsProgram(ListID, Crm.ClsGlobal.ToConnectionstring(options.Database), ConnectionString)
-            System.Windows.Input.Mouse.OverrideCursor = Nothing
+            Try
+                export.ExportWindowsProgram(ListID, Crm.ClsGlobal.ToConnectionstring(options.Database), ConnectionString)
+            Finally
+                System.Windows.Input.Mouse.OverrideCursor = Nothing
+            End Try
         End If
     End Sub
 

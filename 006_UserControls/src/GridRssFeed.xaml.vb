@@ -941,8 +941,11 @@ Partial Public Class GridRssFeed
         Dim ExportBuisinessItem As New Crm.ExportBuisiness
         Mouse.OverrideCursor = Cursors.Wait
         ' Exports only the focused feed, even when several rows are selected.
-        ExportBuisinessItem.ExportRssFeed(RssFeedSelected, True)
-        Mouse.OverrideCursor = Nothing
+        Try
+            ExportBuisinessItem.ExportRssFeed(RssFeedSelected, True)
+        Finally
+            Mouse.OverrideCursor = Nothing
+        End Try
     End Sub
 
     Private Sub BtnExportDatabase_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnExportDatabase.Click
@@ -965,8 +968,11 @@ Partial Public Class GridRssFeed
                 End If
             Next
             Dim MyDatabase As New Crm.ExportBuisinessDataBase
-            MyDatabase.ExportRssFeed(listFeeds, ClsGlobal.ToConnectionstring(options.Database), ConnectionString)
-            Mouse.OverrideCursor = Nothing
+            Try
+                MyDatabase.ExportRssFeed(listFeeds, ClsGlobal.ToConnectionstring(options.Database), ConnectionString)
+            Finally
+                Mouse.OverrideCursor = Nothing
+            End Try
         End If
     End Sub
 

@@ -941,9 +941,11 @@ Partial Public Class GridRssFeedRoot
 
             Dim ok As New Crm.ExportBuisinessDataBase
 
-            ok.ExportRssFeedRoot(ListID, Crm.ClsGlobal.ToConnectionstring(options.Database), tmptitle)
-
-            Mouse.OverrideCursor = Nothing
+            Try
+                ok.ExportRssFeedRoot(ListID, Crm.ClsGlobal.ToConnectionstring(options.Database), tmptitle)
+            Finally
+                Mouse.OverrideCursor = Nothing
+            End Try
         End If
     End Sub
     Public Sub HideButton()
