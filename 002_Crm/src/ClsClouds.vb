@@ -88,8 +88,8 @@ Public Class ClsClouds
     ''' Loads the Clouds rows with the group name joined in as GroupsGroupName. Criteria is raw SQL
     ''' placed after WHERE, so it may name the joined table, e.g. "Groups.GroupID = {guid {...}}",
     ''' and the caller must quote any values in it. For a user who is not an administrator the
-    ''' ClsCriteria security clause is added. The result also replaces the cached list. There is
-    ''' no Try, so database errors reach the caller.
+    ''' ClsCriteria security clause is added. The result also replaces the cached list. Database
+    ''' errors close the connection and reach the caller.
     ''' </summary>
     Public Function GetListClouds(Optional ByVal Criteria As String = "") As DataView
         Dim Dvw As DataView = Nothing
@@ -129,7 +129,12 @@ Public Class ClsClouds
 
         da = New OleDbDataAdapter(cmd)
         Ds = New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView

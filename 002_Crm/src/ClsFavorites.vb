@@ -83,8 +83,8 @@ Public Class ClsFavorites
     ''' Loads the Favorites rows with the group name joined in as GroupsGroupName. Criteria is raw
     ''' SQL placed after WHERE, so it may name the joined table, e.g. "Groups.GroupID = {guid
     ''' {...}}", and the caller must quote any values in it. For a user who is not an administrator
-    ''' the ClsCriteria security clause is added. The result also replaces the cached list. There is
-    ''' no Try, so database errors reach the caller.
+    ''' the ClsCriteria security clause is added. The result also replaces the cached list. Database
+    ''' errors close the connection and reach the caller.
     ''' </summary>
     Public Function GetListFavorites(Optional ByVal Criteria As String = "") As DataView
         Dim Dvw As DataView = Nothing
@@ -124,7 +124,12 @@ Public Class ClsFavorites
 
         da = New OleDbDataAdapter(cmd)
         Ds = New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView

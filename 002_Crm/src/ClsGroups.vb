@@ -43,8 +43,8 @@ Public Class ClsGroups
 
     ''' <summary>
     ''' Loads the Groups rows. Criteria is raw SQL placed after WHERE, so the caller must quote any
-    ''' values in it. The result also replaces the cached list. There is no Try, so database
-    ''' errors reach the caller.
+    ''' values in it. The result also replaces the cached list. Database errors close the connection
+    ''' and reach the caller.
     ''' </summary>
     Public Function GetListGroups(Optional ByVal Criteria As String = "") As DataView
         Dim Dvw As DataView = Nothing
@@ -75,7 +75,12 @@ Public Class ClsGroups
 
         da = New OleDbDataAdapter(cmd)
         Ds = New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView

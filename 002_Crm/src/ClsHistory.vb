@@ -48,7 +48,12 @@ Public Class ClsHistory
         OpenConnection()
         Dim da As New OleDbDataAdapter(New OleDbCommand("Select History.* From History ", SqlConnection)), ds As New DataSet
         Dim dvw As DataView = Nothing
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If

@@ -69,7 +69,7 @@ Public Class ClsMap
     ''' Loads the Map rows with the group name joined in as GroupsGroupName. Criteria is raw SQL
     ''' placed after WHERE, so it may name the joined table, e.g. "Groups.GroupID = {guid {...}}",
     ''' and the caller must quote any values in it. For a user who is not an administrator the
-    ''' ClsCriteria security clause is added. There is no Try, so database errors reach the
+    ''' ClsCriteria security clause is added. Database errors close the connection and reach the
     ''' caller.
     ''' </summary>
     Public Function GetListMap(Optional ByVal Criteria As String = "") As DataView
@@ -110,7 +110,12 @@ Public Class ClsMap
 
         da = New OleDbDataAdapter(cmd)
         Ds = New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView

@@ -59,6 +59,7 @@ Public Class ClsMultipleLink
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -133,7 +134,12 @@ Public Class ClsMultipleLink
 
         Dim da As New OleDbDataAdapter(cmd)
         Dim Ds As New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If

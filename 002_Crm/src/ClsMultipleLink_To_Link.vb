@@ -63,7 +63,12 @@ Public Class ClsMultipleLink_To_Link
 
         Dim da As New OleDbDataAdapter(cmd)
         Dim Ds As New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If

@@ -35,7 +35,12 @@ Public Class ClsPsWds
         End If
         Dim da As New OleDbDataAdapter(cmd), ds As New DataSet
         Dim dvw As DataView = Nothing
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If

@@ -61,6 +61,7 @@ Public Class ClsSearchRobots
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -114,7 +115,12 @@ Public Class ClsSearchRobots
 
         Dim da As New OleDbDataAdapter(cmd)
         Dim Ds As New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If

@@ -78,7 +78,12 @@ Public Class ClsUsers
         End If
         Dim da As New OleDbDataAdapter(cmd), ds As New DataSet
         Dim dvw As DataView = Nothing
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dvw = ds.Tables(0).DefaultView
         End If

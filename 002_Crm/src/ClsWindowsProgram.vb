@@ -63,6 +63,7 @@ Public Class ClsWindowsProgram
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -95,7 +96,12 @@ Public Class ClsWindowsProgram
 
         Dim da As New OleDbDataAdapter(cmd)
         Dim Ds As New DataSet()
-        da.Fill(Ds)
+        Try
+            da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
