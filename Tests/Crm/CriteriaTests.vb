@@ -44,6 +44,12 @@ Public Class CriteriaTests
     End Sub
 
     <Fact>
+    Public Sub OrderInsideAColumnNameIsNoOrderBy()
+        Dim Sql As String = Secured("Select Clouds.* From Clouds Where BorderRssFeedColor = 'Red'", False)
+        Assert.StartsWith("Select Clouds.* From Clouds Where ( BorderRssFeedColor = 'Red') And ( UserID =", Sql)
+    End Sub
+
+    <Fact>
     Public Sub WhereInsideAQuotedValueIsNoWhereClause()
         Dim Sql As String = Secured("Select Clouds.*, 'where' As Kind From Clouds", False)
         Assert.StartsWith("Select Clouds.*, 'where' As Kind From Clouds Where ( UserID =", Sql)
