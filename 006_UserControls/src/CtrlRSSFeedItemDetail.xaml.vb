@@ -217,7 +217,7 @@ Partial Public Class CtrlRssFeedItemDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(_LastSavedRssFeedItemID)
+            RaiseEvent HideScreenOk(LastSavedRssFeedItemID)
         End If
     End Sub
     Public Function CheckInput() As Boolean
@@ -242,14 +242,14 @@ Partial Public Class CtrlRssFeedItemDetail
     ''' Set only by BtnNew_Click; nothing here resets it.
     ''' </summary>
     Private Property MultipeAdd As Boolean
-    Private _LastSavedRssFeedItemID As Long
+    Private LastSavedRssFeedItemID As Long
 
 
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If save() = False Then Return
         ' Marks that at least one item was saved, so a later Cancel still raises HideScreenOk.
         MultipeAdd = True
-        _LastSavedRssFeedItemID = RssFeedItem.RssFeedItemID
+        LastSavedRssFeedItemID = RssFeedItem.RssFeedItemID
         ' The screen is reset for another new item, and status returns to Addnew.
         ShowForAddNew()
     End Sub

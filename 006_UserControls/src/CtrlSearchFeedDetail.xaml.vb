@@ -148,7 +148,7 @@ Partial Public Class CtrlSearchFeedDetail
 
         Else
             MultipeAdd = False
-            RaiseEvent HideScreenOk(_LastSavedID)
+            RaiseEvent HideScreenOk(LastSavedSearchFeedID)
 
         End If
 
@@ -173,12 +173,12 @@ Partial Public Class CtrlSearchFeedDetail
     End Function
 
     Private Property MultipeAdd() As Boolean
-    Private _LastSavedID As Guid
+    Private LastSavedSearchFeedID As Guid
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
         ' Set only after a successful save; OK and Cancel set it back to False.
         MultipeAdd = True
-        _LastSavedID = SearchFeed.SearchFeedID
+        LastSavedSearchFeedID = SearchFeed.SearchFeedID
         ShowForAddNew()
     End Sub
     Private Sub TxtNameSearch_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtNameSearch.GotFocus
