@@ -11,10 +11,7 @@ Public Class CtrlScreenSettingsDetail
         ' Save runs first so okClick listeners see the new options.
         Try
             Save()
-        Catch ex As InvalidCastException
-            MessageBox.Show(ex.Message)
-            Exit Sub
-        Catch ex As OverflowException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             MessageBox.Show(ex.Message)
             Exit Sub
         End Try
