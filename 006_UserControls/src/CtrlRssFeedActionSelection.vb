@@ -450,10 +450,10 @@ Partial Public Class CtrlRssFeedActionSelection
             stpFeeds.Children.Add(page)
             cn += 1
             feedHeight = 0
-            ' A single feed is opened at once. If the control is 100 pixels high or less (for
-            ' example ActualHeight 0 before the first layout), the switch to full state waits for
-            ' the first SizeChanged through DoitByResize.
-            If dv.Count = 1 Then
+            ' A single feed is opened at once; the root row is not. If the control is 100 pixels
+            ' high or less (for example ActualHeight 0 before the first layout), the switch to full
+            ' state waits for the first SizeChanged through DoitByResize.
+            If dv.Count = 1 AndAlso C > -1 Then
                 feedHeight = CLng(Me.ActualHeight)
                 page.Load()
                 If feedHeight > 100 Then
@@ -905,7 +905,7 @@ Partial Public Class CtrlRssFeedActionSelection
         If User.Administrator = True Then
             Return True
         Else
-            rssfeed.Fetch(GetRssFeedID)
+            rssfeed.Fetch(RssFeedIDCurrent)
 
             ' A non-administrator may change only private items they own.
             If rssfeed.UserID = user.UserID And rssfeed.PrivateItem = True Then
@@ -1180,7 +1180,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
             Exit Sub
         End If
-        If rssfeed.Fetch(RssFeedIDCurrent) Then
+        If rssfeed.Fetch(RssFeedIDCurrent) AndAlso PossibleToDo() Then
 
             Dim scrRssFeed As New ScrRssFeedDetail
             scrRssFeed.RssFeed = rssfeed
@@ -1207,7 +1207,7 @@ Partial Public Class CtrlRssFeedActionSelection
             Exit Sub
         End If
 
-        If rssfeed.Fetch(RssFeedIDCurrent) Then
+        If rssfeed.Fetch(RssFeedIDCurrent) AndAlso PossibleToDo() Then
             If clsMessageBox.MessageBoxYesNo("Do you want to delete the current record " & rssfeed.Name & "?", "Albatross Rss", Window.GetWindow(Me)) Then
                 ' On a failed delete the list is not reloaded and the error text is shown.
                 If rssfeed.Delete() = False Then
@@ -1237,6 +1237,10 @@ Partial Public Class CtrlRssFeedActionSelection
     End Sub
 
     Private Sub imgAddToFeefBuilder_MouseLeftButtonDown(sender As Object, e As Input.MouseButtonEventArgs) Handles imgAddToFeefBuilder.MouseLeftButtonDown
+        If currentIndex < 0 Then
+            clsMessageBox.MessageBoxOK("Open first a Rss Feed", "Albatross Rss", Window.GetWindow(Me))
+            Exit Sub
+        End If
         Dim SelSelectRssRoot As New ScrRssFeedRootSelection
 
         SelSelectRssRoot.setEditInvisible()
