@@ -31,6 +31,9 @@ Partial Public Class GridClouds
         InitializeComponent()
 
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
+        statusButton()
     End Sub
 
     Private Sub GridViewColumnHeader_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
@@ -159,8 +162,6 @@ Partial Public Class GridClouds
     Public Sub New()
 
         InitializeComponent()
-        ' Only this constructor loads queries and button states. The one taking a connection
-        ' string does neither.
         OpenQueries()
         statusSearchButton()
         statusButton()
@@ -857,7 +858,7 @@ Partial Public Class GridClouds
     End Sub
 
     Public Sub statusButton()
-        ' Only Opacity changes here. IsEnabled, once set False by a header click, is not restored.
+        ' Only Opacity changes here. IsEnabled, set False by a header click, comes back in BindData.
         ' With no selection (index -1), Up is full opacity, and Down is dimmed only when the list
         ' is empty.
         If LstClouds.SelectedIndex = LstClouds.Items.Count - 1 Then

@@ -35,6 +35,8 @@ Partial Public Class GridSearchFeed
         InitializeComponent()
         _ConnectionString = ConnectionString
         ' Add any initialization after the InitializeComponent() call.
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
 

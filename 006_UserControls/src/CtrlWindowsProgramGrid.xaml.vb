@@ -64,6 +64,9 @@ Partial Public Class GridWindowsProgram
 
         ' Add any initialization after the InitializeComponent() call.
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
+        statusButton()
 
     End Sub
     Public Property UniqueIdentifier() As String

@@ -54,6 +54,8 @@ Partial Public Class GridClickRegistration
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         Me.ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
     Private _UniqueIdentifier As String = ""

@@ -135,6 +135,9 @@ Partial Public Class GridRssFeed
     Public Sub New(ByVal ConnectionString As String)
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
+        statusButton()
     End Sub
     Public DefaulValues As New Hashtable
     Dim NameSelection As Object = "RssFeed Screen"
