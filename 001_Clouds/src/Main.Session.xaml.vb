@@ -504,9 +504,9 @@ Partial Public Class Main
             addField("ALTER TABLE MultipleSearch_To_Search ADD COLUMN FavoriteID Guid")
 
 
-            ' The table is created empty and its columns are added one by one, each through
+            ' The table is created with its key and its columns are added one by one, each through
             ' addField, so an existing table or column is skipped.
-            addField("CREATE TABLE Browsers ")
+            addField("CREATE TABLE Browsers (BrowserID Guid)")
             addField("ALTER TABLE Browsers ADD COLUMN BrowserName  TEXT(50)")
             addField("ALTER TABLE Browsers ADD COLUMN Executable  TEXT(255)")
             addField("ALTER TABLE Browsers ADD COLUMN Download  TEXT(255)")
@@ -707,7 +707,9 @@ Partial Public Class Main
                     Dim TmpID As Guid = logonGetFirstAdministrator()
                     options.LastUser = TmpID.ToString
                 End If
-                setUser(New Guid(options.LastUser))
+                If Not logon(options.LastUser) Then
+                    End
+                End If
 
             End If
             InitStartSettings(True)
