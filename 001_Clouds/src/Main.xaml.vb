@@ -42,7 +42,7 @@ Partial Public Class Main
                         options.Database = GetMapExecutable() & "clouds.alb"
                     Else
                         MsgBox("Database not found. Put an Albatross Database with the name clouds.alb in the map " & GetMapExecutable() & " or restore this database " & options.Database & " and try it again")
-                        Debugger.Break()
+                        If Debugger.IsAttached Then Debugger.Break()
                     End If
                 End If
                 options.Encryption = False
@@ -268,16 +268,15 @@ Partial Public Class Main
         BrowserMenus(False)
     End Sub
     ''' <summary>
-    ''' The encryption flag is set before clearAll runs, so it changes even when clearAll returns
-    ''' False. The database itself is only switched after all tabs were cleared.
+    ''' The encryption flag and the database are only switched after all tabs were cleared.
     ''' </summary>
     Private Sub DatabaseOpen(ByVal database As String, ByVal Encription As Boolean) Handles ColTabItems.DoDatabaseOpen
-        If Encription Then
-            options.Encryption = True
-        Else
-            options.Encryption = False
-        End If
         If ColTabItems.clearAll(False) Then
+            If Encription Then
+                options.Encryption = True
+            Else
+                options.Encryption = False
+            End If
             options.Database = database
             setDatabase(False, "")
         End If
