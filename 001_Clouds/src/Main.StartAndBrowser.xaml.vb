@@ -47,9 +47,9 @@ Partial Public Class Main
 
                 For Each Map In LstMapsFavorites
 
-                    ' Top level only, because every subfolder is visited on its own. The pattern
-                    ' takes all files, not just shortcut files.
-                    Dim RS As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(Map, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
+                    ' Top level only, because every subfolder is visited on its own. Only Internet
+                    ' shortcut files are taken.
+                    Dim RS As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(Map, FileIO.SearchOption.SearchTopLevelOnly, "*.url")
 
                     Dim favoritename As String = IO.Path.GetFileName(Map)
 
@@ -162,13 +162,13 @@ Partial Public Class Main
 
                 Next
 
-                ' Reached only when the whole import ran. A failure anywhere is swallowed by the
-                ' outer Catch, and then no message appears.
+                ' Reached only when the whole import ran. A failure elsewhere ends in the outer
+                ' Catch, which shows it.
                 clsMessageBox.MessageBoxOK("The favorite links from the Microsoft Internet Explorer are imported in Albatross?", "Albatross Rss", Me)
 
             End If
         Catch ex As Exception
-
+            clsMessageBox.MessageBoxOK(ex.Message, "Error", Me)
         End Try
         ' Runs on every path: after an error, after a decline and after success.
         Cursor = System.Windows.Input.Cursors.Arrow
@@ -759,6 +759,7 @@ Partial Public Class Main
                                     System.IO.File.Copy(plusbar(options.MapDocuments) & "clouds.alb", plusbar(myBrowse.SelectedPath) & "clouds.alb", True)
                                 End If
                             Catch
+                                Throw
                             End Try
                         Else
 
@@ -769,7 +770,8 @@ Partial Public Class Main
                     End If
 
                 End If
-                ' Shown whenever no exception occurred, including after a cancelled folder dialog.
+                ' Shown whenever no exception occurred, including after a cancelled folder dialog. A
+                ' failed database copy goes to the Catch below instead.
                 clsMessageBox.MessageBoxOK("USB installation finisched on " & myBrowse.SelectedPath, "Information")
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation)
