@@ -28,12 +28,9 @@ Partial Public Class GridClouds
     End Property
     Public Sub New(ByVal ConnectionString As String)
 
-        InitializeComponent()
+        Me.New()
 
         _ConnectionString = ConnectionString
-        OpenQueries()
-        statusSearchButton()
-        statusButton()
     End Sub
 
     Private Sub GridViewColumnHeader_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

@@ -31,12 +31,9 @@ Partial Public Class GridSearchFeed
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
 
-        ' This call is required by the designer.
-        InitializeComponent()
+        ' New() builds the control and loads the saved queries.
+        Me.New()
         _ConnectionString = ConnectionString
-        ' Add any initialization after the InitializeComponent() call.
-        OpenQueries()
-        statusSearchButton()
 
     End Sub
 

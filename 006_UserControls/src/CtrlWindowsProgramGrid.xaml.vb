@@ -59,14 +59,10 @@ Partial Public Class GridWindowsProgram
     Private _UniqueIdentifier As String = ""
     Public Sub New(ByVal ConnectionString As String)
 
-        ' This call is required by the Windows Form Designer.
-        InitializeComponent()
+        ' New() builds the control and loads the saved queries.
+        Me.New()
 
-        ' Add any initialization after the InitializeComponent() call.
         Me._ConnectionString = ConnectionString
-        OpenQueries()
-        statusSearchButton()
-        statusButton()
 
     End Sub
     Public Property UniqueIdentifier() As String

@@ -51,11 +51,9 @@ Partial Public Class GridClickRegistration
     End Sub
     Public Property ConnectionString() As String
     Public Sub New(ByVal ConnectionString As String)
-        ' This call is required by the Windows Form Designer.
-        InitializeComponent()
+        ' New() builds the control and loads the saved queries.
+        Me.New()
         Me.ConnectionString = ConnectionString
-        OpenQueries()
-        statusSearchButton()
     End Sub
 
     Private _UniqueIdentifier As String = ""

@@ -133,11 +133,8 @@ Partial Public Class GridRssFeed
     ''' Constuctor for mdi
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
-        InitializeComponent()
+        Me.New()
         _ConnectionString = ConnectionString
-        OpenQueries()
-        statusSearchButton()
-        statusButton()
     End Sub
     Public DefaulValues As New Hashtable
     Dim NameSelection As Object = "RssFeed Screen"
