@@ -333,7 +333,7 @@ Partial Public Class CtrlCloudsDetail
             ' After "save and add new", at least one record has already been written, so
             ' cancelling still reports OK to the host.
             MultipeAdd = False
-            RaiseEvent HideScreenOk(Me._CloudID)
+            RaiseEvent HideScreenOk(LastSavedCloudID)
         End If
 
     End Sub
@@ -395,6 +395,7 @@ Partial Public Class CtrlCloudsDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private LastSavedCloudID As Guid
 
     Private Property MultipeAdd() As Boolean
 
@@ -411,7 +412,7 @@ Partial Public Class CtrlCloudsDetail
         ' If saving fails, the current entry stays on screen for correction.
         If Not Save() Then Exit Sub
         MultipeAdd = True
-        _CloudID = Me.Clouds.CloudID
+        LastSavedCloudID = Me.Clouds.CloudID
         ShowForAddNew()
     End Sub
 
