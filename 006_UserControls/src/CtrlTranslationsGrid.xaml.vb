@@ -9,12 +9,11 @@ Imports Microsoft.Win32
 Public Class GridTranslations
 
     ''' <summary>
-    ''' This constructor does not load saved queries, unlike the parameterless one.
+    ''' New() builds the control and loads the saved queries.
     ''' </summary>
     Public Sub New(ConnectionString As String)
 
-        ' This call is required by the designer.
-        InitializeComponent()
+        Me.New()
 
         ' Add any initialization after the InitializeComponent() call.
         _ConnectionString = ConnectionString

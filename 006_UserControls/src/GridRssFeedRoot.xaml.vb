@@ -49,12 +49,9 @@ Partial Public Class GridRssFeedRoot
     End Property
 
     Public Sub New(ConnectionString As String)
-        ' This call is required by the designer.
-        InitializeComponent()
+        ' New() builds the control and loads the saved queries.
+        Me.New()
         _ConnectionString = ConnectionString
-        OpenQueries()
-        statusSearchButton()
-        statusButton()
 
 
     End Sub

@@ -94,7 +94,7 @@ Partial Public Class GridWebsite
     ''' Only the parameterless constructor loads the saved query list.
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
-        Me.InitializeComponent()
+        Me.New()
 
         Me._ConnectionString = ConnectionString
 
